@@ -147,6 +147,7 @@ Module LogToDB
         ' One transaction covers every file. It is committed only if no send failed.
         BeginTransaction()
         For Each tAFile As String In FilesInfo
+            spookedDT.Clear()
             LogHandler.LogInfo(GetType(LogToDB), "Checking if " & Path.GetFileName(tAFile) & " needs to be read")
             Dim tFileInfo As FileInfo = New FileInfo(tAFile)
             ' This is the last write time, and it is also what gets stored as LastWrite.
@@ -174,9 +175,8 @@ Module LogToDB
             End If
 
             If CondermedSuc Then
-
+                IsInDBalready = True
                 If fileLastWriteTimeFromDB < tFileLastAccess Then
-                    IsInDBalready = True
                     ContinueWithLogfile = True
                 End If
             End If
@@ -199,6 +199,13 @@ Module LogToDB
                 Dim ParameterList As New List(Of SqlParameter)
                 ParameterList.Add(New Data.SqlClient.SqlParameter(String.Format("@{0}", "FileNameFullPath"), tAFile))
                 ParameterList.Add(New Data.SqlClient.SqlParameter(String.Format("@{0}", "LastWrite"), tFileLastAccess))
+                ' The file row is written before its FileID is read, so new rows get that FileID.
+                If IsInDBalready Then
+                    'UPDATE FILE IN DB
+                    UpdateFileInDB(ParameterList)
+                Else
+                    InsertFileIntoDB(ParameterList)
+                End If
                 Dim i As Integer = 0
                 Dim LastSecondFromDB As DateTime = Nothing
                 Dim UsedDateTime As Nullable(Of DateTime) = Nothing 'Start at 0
@@ -516,14 +523,6 @@ Module LogToDB
 
                     End If
                 Next
-                ' IsInDBalready is True only when the stored write time is older than the file's.
-                ' In every other case the file row is inserted.
-                If IsInDBalready Then
-                    'UPDATE FILE IN DB
-                    UpdateFileInDB(ParameterList)
-                Else
-                    InsertFileIntoDB(ParameterList)
-                End If
                 LogHandler.LogInfo(GetType(LogToDB), "Finished Computing " & Path.GetFileName(tAFile) & ".")
             End If
 

@@ -42,7 +42,7 @@ Module mMain
             ' unknown mode matches no case and does nothing.
             Select Case mode.ToLower
                 Case "read"
-                    LogToDB.d(path)
+                    LogToDB.OptimizedLogAll(path)
                 Case "write"
                     ExportToExcel(path, My.Settings.TemplatePath)
                 Case "lic"
