@@ -186,7 +186,7 @@ Friend Class CodeGen
         Return Chr(ZielByte)
     End Function
 
-    Public Function Code(ByVal codestr As String, ByVal InitValRndGen) As String
+    Public Function Code(ByVal codestr As String, ByVal InitValRndGen As Object) As String
         codestr = VerBuxelLeft(codestr)
         codestr = VerBuxelRight(codestr)
         codestr = VerBuxelLeft(codestr)
@@ -216,7 +216,7 @@ Friend Class CodeGen
         Return HexStr
     End Function
 
-    Function Decode(ByVal codestr As String, ByVal InitValRndGen)
+    Function Decode(ByVal codestr As String, ByVal InitValRndGen As Object)
 
         Dim VerStr As String = "", Counter As Integer
         codestr = Replace(codestr, " ", "")

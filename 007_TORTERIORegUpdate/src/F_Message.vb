@@ -355,6 +355,8 @@ Partial Friend Class F_Message
                     End If
                 End If
             End If
+            ' RetryActivation is set on the function's result: hand that on when no valid code came.
+            If Me.CodeInfo Is Nothing OrElse Not Me.CodeInfo.CodeOK Then Me.CodeInfo = TORTERIO_Register
             Return Me.CodeInfo
         Catch ex As Exception
             ' After an exception the function returns the empty CodeInfo created at the start, not
