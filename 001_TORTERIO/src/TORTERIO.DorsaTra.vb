@@ -269,18 +269,14 @@ Partial Public Class DorsaTra
                     False)
 
                 'Set Markcolor and Hyperlinks...
-                Dim HClIndex As Integer = 0
-                ' Messages are consumed from the last to the first, one per primary pair. The n-th
-                ' primary pair gets message Count-n+1 (the Collection is 1-based). Each copy gets
-                ' its own message only when the map yields primary pairs in reverse order of
-                ' ObjIDs.
-                If HyperIsSet Then HClIndex = HyperLinkMarkColl.Count
+                ' Each primary pair gets the message at the position of its source ID in ObjIDs
+                ' (the Collection is 1-based), whatever order the map yields the pairs in.
                 For Each dbObjPair As Teigha.DatabaseServices.IdPair In idMap
 
 
                     ' Only primary pairs are the entities asked for. Referenced objects cloned
                     ' along with them (layers, linetypes and so on) are neither recolored nor
-                    ' counted.
+                    ' given a message.
                     If dbObjPair.IsPrimary Then
 
                         Dim ent As Teigha.DatabaseServices.Entity = _
@@ -292,7 +288,7 @@ Partial Public Class DorsaTra
 
                         If HyperIsSet Then
                             'set hyperlinks for display list in pallet
-                            Dim strTemp As String = HyperLinkMarkColl(HClIndex)
+                            Dim strTemp As String = HyperLinkMarkColl(ObjIDs.IndexOf(dbObjPair.Key) + 1)
                             ' "\n" here is the two characters backslash and n, not a line break,
                             ' because VB strings have no escapes. Empty or blank pieces are
                             ' skipped, so each remaining piece becomes one hyperlink description.
@@ -304,8 +300,6 @@ Partial Public Class DorsaTra
                                 End If
                             Next
                         End If
-
-                        HClIndex -= 1
 
                     End If
 
@@ -1229,6 +1223,64 @@ Partial Public Class DorsaTra
                 Next
             End If
             pValue &= ")"
+
+        End Sub
+
+        ''' <summary>
+        ''' Reads one property of DBObj and renders its value as text: value types and strings by
+        ''' value, objects by name only, ids by the name of the object they point to. Excluded
+        ''' names and values that can't be read get the "...unhandeled..." marker.
+        ''' </summary>
+        Public Sub New(ByRef ParentEnt As TORTERIODwgCompEnt, _
+                       ByRef TrAct As Transaction, _
+                       ByRef DBObj As DBObject, _
+                       ByRef PropInf As System.Reflection.PropertyInfo, _
+                       ByVal EvalSubEnts As Boolean)
+
+            pParent = ParentEnt
+
+            pName = PropInf.Name
+            pType = PropInf.PropertyType
+            pIsClass = pType.IsClass
+            pIsPublic = pType.IsPublic
+            pIsSealed = pType.IsSealed
+            pIsVisible = pType.IsVisible
+            pIsValueType = pType.IsValueType OrElse pType Is GetType(String)
+
+            pValue = "...unhandeled..."
+            If InStr(ExcludePropNames, ";" & pName & ";") = 0 Then
+                Try
+                    Dim PropVal As Object = PropInf.GetValue(DBObj, Nothing)
+
+                    If PropVal Is Nothing Then
+                        pValue = ""
+                    ElseIf TypeOf PropVal Is ObjectId Then
+                        Dim SubID As ObjectId = CType(PropVal, ObjectId)
+                        If SubID.IsNull Then
+                            pValue = ""
+                        ElseIf EvalSubObj_NameOnly OrElse Not EvalSubEnts Then
+                            ' Ids differ between drawings, the name of the object they point to not.
+                            Dim SubObj As DBObject = TrAct.GetObject(SubID, OpenMode.ForRead)
+                            If TypeOf SubObj Is SymbolTableRecord Then
+                                pValue = CType(SubObj, SymbolTableRecord).Name
+                            Else
+                                pValue = SubObj.GetType.ToString
+                            End If
+                        Else
+                            AddSubEnt(New TORTERIODwgCompEnt(TrAct, SubID, False))
+                            pValue = ""
+                        End If
+                    ElseIf pIsValueType Then
+                        pValue = PropVal.ToString
+                    ElseIf EvalSubObj_NameOnly Then
+                        pValue = PropVal.ToString
+                    End If
+
+                Catch ex As Exception
+                    ' A property that throws for this object stays unhandled.
+                    If OutputUnhandled Then pValue = "...unhandeled: " & ex.Message
+                End Try
+            End If
 
         End Sub
 
