@@ -52,8 +52,9 @@ Public Class ISHDB
             If checkOpen Then
                 If pConnectionBase.State <> ConnectionState.Open Then pConnectionBase.Open()
 
-                Dim queryresult As Integer = RunQuery_ExecuteNonQuery("SELECT * FROM LANG", Nothing)
-                ' RunQuery_ExecuteNonQuery gives -1 on failure, so zero or more counts as success.
+                ' ExecuteNonQuery gives -1 for a SELECT even when it succeeds, so the probe reads the
+                ' table: RunQuery gives Nothing on failure, which counts as -1.
+                Dim queryresult As Integer = If(RunQuery("SELECT * FROM LANG") Is Nothing, -1, 0)
                 If queryresult >= 0 Then ' Success
                     success = True
                 End If
