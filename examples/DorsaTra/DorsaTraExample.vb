@@ -55,6 +55,7 @@ Module DorsaTraExample
             ms.AppendEntity(New DBText With {.TextString = "Store", .Position = New Point3d(20, 40, 0)})
             tr.Commit()
         End Using
+        CurrDB.SaveAs(CurrFile)
 
         'original name from the marks, then compare into a new diff drawing
         Dim OrigName As String = TORTERIO.DorsaTra.getOrigDwgName(CurrDB)
