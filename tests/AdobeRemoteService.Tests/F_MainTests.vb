@@ -1,10 +1,3 @@
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Reflection
-Imports System.ServiceModel
-Imports System.Windows.Forms
-Imports Xunit
-
 ''' <summary>
 ''' F_Main as the program starts it: showing the form opens the WCF host on the address of the
 ''' settings (127.0.0.1, port 8000, metadata on 8001). Needs a display (xvfb-run).

@@ -1,7 +1,3 @@
-Imports System.ComponentModel
-Imports TORTERIO.TORTERIOTools.CyreTro
-Imports Xunit
-
 ''' <summary>
 ''' TORTERIOTypeDesc used the way a PropertyGrid uses it: TypeDescriptor, descriptors, converters.
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports Xunit
-
 ''' <summary>
 ''' DorsaTra on drawings of the CAD host stand-in: an original with the texts A, B and C is saved,
 ''' marked and saved again; the tests change a copy of it and compare.

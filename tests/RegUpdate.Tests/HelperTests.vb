@@ -1,5 +1,3 @@
-Imports Xunit
-
 ''' <summary>
 ''' Updater command line, file encoding and the code generator.
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports Xunit
-
 ''' <summary>
 ''' Starts the refusing registration service stand-in (stubs/RegService) once for the class.
 ''' </summary>

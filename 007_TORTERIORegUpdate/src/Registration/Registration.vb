@@ -1,6 +1,3 @@
-Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
-Imports System.IO
-
 Namespace Registration
 
     ''' <summary>
