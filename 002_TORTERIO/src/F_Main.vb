@@ -124,6 +124,11 @@ Public Class F_Main
         ' CMD_Start also closes the dialog through its DialogResult, so this flag is what tells
         ' Start apart from Cancel or the close box. DataIsOK depends on it.
         Me.pDialogExitedWithOK = True
+        ' The update reads the folder from the settings, so a folder typed into the box is saved here.
+        If My.Computer.FileSystem.DirectoryExists(Me.TXT_BlockBaseDir.Text) Then
+            My.Settings.AppForm_BlockBaseDir = Me.TXT_BlockBaseDir.Text
+            My.Settings.Save()
+        End If
     End Sub
 
 End Class
