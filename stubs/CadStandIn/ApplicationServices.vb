@@ -25,9 +25,6 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         Public Shared Sub UpdateScreen()
             Console.Out.Flush()
         End Sub
-        Public Shared Sub ShowAlertDialog(ByVal message As String)
-            Console.WriteLine(message)
-        End Sub
         ''' <summary>stand-in for NETLOAD: starts each IExtensionApplication of the assembly and registers its commands</summary>
         Public Shared Sub NetLoad(ByVal plugin As Reflection.Assembly)
             For Each t As Type In plugin.GetTypes
@@ -42,9 +39,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices
     End Class
 
     Public Class Window
-        Public ReadOnly Property HasFocus As Boolean
         Public Sub Focus()
-            _HasFocus = True
         End Sub
     End Class
 
@@ -54,11 +49,6 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         Private ReadOnly pList As New List(Of Document)
         Private pCount As Integer
         Public Property MdiActiveDocument As Document
-        Public ReadOnly Property Count As Integer
-            Get
-                Return pList.Count
-            End Get
-        End Property
         ''' <summary>new drawing (from the template file when it exists), named DrawingN.dwg until saved</summary>
         Public Function Add(ByVal templateFileName As String) As Document
             Dim db As New Database(True, False)
@@ -95,7 +85,6 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         Private ReadOnly pDb As Database
         Private ReadOnly pEd As Editor
         Private pCom As Object
-        Friend pLocks As Integer
         Friend Sub New(ByVal db As Database)
             pDb = db
             pEd = New Editor(Me)
@@ -110,24 +99,13 @@ Namespace Autodesk.AutoCAD.ApplicationServices
                 Return pEd
             End Get
         End Property
-        Public ReadOnly Property Name As String
-            Get
-                Return pDb.Filename
-            End Get
-        End Property
         Public ReadOnly Property TransactionManager As TransactionManager
             Get
                 Return pDb.TransactionManager
             End Get
         End Property
-        Public ReadOnly Property IsLocked As Boolean
-            Get
-                Return pLocks > 0
-            End Get
-        End Property
         Public Function LockDocument() As DocumentLock
-            pLocks += 1
-            Return New DocumentLock(Me)
+            Return New DocumentLock
         End Function
         ''' <summary>the COM document (AcadDocument) of this drawing</summary>
         Public Function GetAcadDocument() As Object
@@ -152,21 +130,13 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         Public Sub CloseAndDiscard()
             Application.DocumentManager.Remove(Me)
         End Sub
-        Public Sub CloseAndSave(ByVal fileName As String)
-            pDb.SaveAs(fileName, DwgVersion.Current)
-            Application.DocumentManager.Remove(Me)
-        End Sub
     End Class
 
     Public Class DocumentLock
         Implements IDisposable
-        Private pDoc As Document
-        Friend Sub New(ByVal doc As Document)
-            pDoc = doc
+        Friend Sub New()
         End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
-            If pDoc IsNot Nothing Then pDoc.pLocks -= 1
-            pDoc = Nothing
         End Sub
     End Class
 
@@ -184,11 +154,6 @@ Namespace Autodesk.AutoCAD.EditorInput
         Friend Sub New(ByVal doc As Document)
             pDoc = doc
         End Sub
-        Public ReadOnly Property Document As Document
-            Get
-                Return pDoc
-            End Get
-        End Property
         Public Sub WriteMessage(ByVal message As String, ByVal ParamArray parameter() As Object)
             Console.Write(If(parameter.Length > 0, String.Format(message, parameter), message))
         End Sub

@@ -28,11 +28,8 @@ Namespace Autodesk.AutoCAD.Colors
             If index = 0 Then RetVal.pMethod = ColorMethod.ByBlock
             Return RetVal
         End Function
-        Public Shared Function FromRgb(ByVal r As Byte, ByVal g As Byte, ByVal b As Byte) As Color
-            Return New Color With {.pMethod = ColorMethod.ByColor, .pIndex = -1, .pR = r, .pG = g, .pB = b}
-        End Function
         Public Shared Function FromColor(ByVal c As System.Drawing.Color) As Color
-            Return FromRgb(c.R, c.G, c.B)
+            Return New Color With {.pMethod = ColorMethod.ByColor, .pIndex = -1, .pR = c.R, .pG = c.G, .pB = c.B}
         End Function
         Public ReadOnly Property ColorMethod As ColorMethod
             Get
@@ -57,15 +54,6 @@ Namespace Autodesk.AutoCAD.Colors
         Public ReadOnly Property Blue As Byte
             Get
                 Return pB
-            End Get
-        End Property
-        ''' <summary>the true colour; index colours give their RGB only for 1-7</summary>
-        Public ReadOnly Property ColorValue As System.Drawing.Color
-            Get
-                If pMethod = ColorMethod.ByColor Then Return System.Drawing.Color.FromArgb(pR, pG, pB)
-                Dim basic() As String = {"Black", "Red", "Yellow", "Lime", "Cyan", "Blue", "Magenta", "White"}
-                If pIndex >= 1 AndAlso pIndex <= 7 Then Return System.Drawing.Color.FromName(basic(pIndex))
-                Return System.Drawing.Color.Empty
             End Get
         End Property
         Public Overrides Function Equals(ByVal obj As Object) As Boolean

@@ -92,10 +92,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             If pDb IsNot Nothing Then pDb.pObjects.TryGetValue(pH, RetVal)
             Return RetVal
         End Function
-        ''' <summary>opens the object in the top transaction of its database</summary>
-        Public Function GetObject(ByVal mode As OpenMode) As DBObject
-            Return pDb.TransactionManager.TopTransaction.GetObject(Me, mode)
-        End Function
         Public Shared Operator =(ByVal a As ObjectId, ByVal b As ObjectId) As Boolean
             Return a.pDb Is b.pDb AndAlso a.pH = b.pH
         End Operator
@@ -115,13 +111,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public Class ObjectIdCollection
         Inherits System.Collections.ObjectModel.Collection(Of ObjectId)
-        Public Sub New()
-        End Sub
-        Public Sub New(ByVal ids() As ObjectId)
-            For Each id As ObjectId In ids
-                Add(id)
-            Next
-        End Sub
     End Class
 
     Public Class DBObjectCollection
@@ -164,11 +153,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Public Structure IdPair
         Public ReadOnly Property Key As ObjectId
         Public ReadOnly Property Value As ObjectId
-        Public ReadOnly Property IsCloned As Boolean
         Public ReadOnly Property IsPrimary As Boolean
-        Public ReadOnly Property IsOwnerXlated As Boolean
-        Public Sub New(ByVal key As ObjectId, ByVal value As ObjectId, ByVal isCloned As Boolean, ByVal isPrimary As Boolean, ByVal isOwnerXlated As Boolean)
-            Me.Key = key : Me.Value = value : Me.IsCloned = isCloned : Me.IsPrimary = isPrimary : Me.IsOwnerXlated = isOwnerXlated
+        Public Sub New(ByVal key As ObjectId, ByVal value As ObjectId, ByVal isPrimary As Boolean)
+            Me.Key = key : Me.Value = value : Me.IsPrimary = isPrimary
         End Sub
     End Structure
 
@@ -221,11 +208,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return If(pDb Is Nothing, ObjectId.Null, New ObjectId(pDb, pH))
             End Get
         End Property
-        Public ReadOnly Property Id As ObjectId
-            Get
-                Return ObjectId
-            End Get
-        End Property
         Public ReadOnly Property Handle As Handle
             Get
                 Return New Handle(pH)
@@ -251,16 +233,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return pWrite
             End Get
         End Property
-        Public ReadOnly Property IsReadEnabled As Boolean
-            Get
-                Return True
-            End Get
-        End Property
-        Public ReadOnly Property IsNewObject As Boolean
-            Get
-                Return pDb Is Nothing
-            End Get
-        End Property
         ''' <summary>the stand-in holds no proxy objects</summary>
         Public ReadOnly Property IsAProxy As Boolean
             Get
@@ -270,9 +242,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub UpgradeOpen()
             Touch()
             pWrite = True
-        End Sub
-        Public Sub DowngradeOpen()
-            pWrite = False
         End Sub
         Public Sub [Erase]()
             [Erase](True)
@@ -369,7 +338,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Dim c As DBObject = Snapshot()
             c.pErased = False : c.pWrite = False : c.pDb = Nothing
             dest.AddObject(c, owner)
-            map.Add(New IdPair(ObjectId, c.ObjectId, True, primary, True))
+            map.Add(New IdPair(ObjectId, c.ObjectId, primary))
             For Each f As FieldInfo In Fields(Me.GetType())
                 If f.FieldType Is GetType(ObjectId) AndAlso f.Name <> "pOwner" Then
                     f.SetValue(c, dest.MapRecord(CType(f.GetValue(Me), ObjectId), map, drc))
@@ -420,17 +389,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return If(pStack.Count > 0, pStack(pStack.Count - 1), Nothing)
             End Get
         End Property
-        Public ReadOnly Property NumberOfActiveTransactions As Integer
-            Get
-                Return pStack.Count
-            End Get
-        End Property
         Public Sub AddNewlyCreatedDBObject(ByVal obj As DBObject, ByVal add As Boolean)
             TopTransaction.AddNewlyCreatedDBObject(obj, add)
         End Sub
     End Class
 
-    ''' <summary>Commit keeps the changes; Abort, or Dispose without Commit, puts back every object it touched and removes the ones added in it</summary>
+    ''' <summary>Commit keeps the changes; Dispose without Commit puts back every object it touched and removes the ones added in it</summary>
     Public Class Transaction
         Implements IDisposable
         Private ReadOnly pTm As TransactionManager
@@ -471,9 +435,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
         Public Sub Commit()
             Finish(True)
-        End Sub
-        Public Sub Abort()
-            Finish(False)
         End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
             If Not pDone Then Finish(False)

@@ -54,14 +54,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return Table(0)(BlockTableRecord.ModelSpace)
             End Get
         End Property
-        Public Property Clayer As ObjectId
-            Get
-                Return pClayer
-            End Get
-            Set(ByVal value As ObjectId)
-                pClayer = value
-            End Set
-        End Property
         Public ReadOnly Property Filename As String
             Get
                 Return pFilename
@@ -93,10 +85,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Return obj.ObjectId
         End Function
 
-        Public Function GetObjectId(ByVal createIfNotFound As Boolean, ByVal objHandle As Handle, ByVal identifier As Integer) As ObjectId
-            If Not pObjects.ContainsKey(objHandle.Value) Then Throw New InvalidOperationException("eUnknownHandle")
-            Return New ObjectId(Me, objHandle.Value)
-        End Function
         Public Function TryGetObjectId(ByVal objHandle As Handle, ByRef id As ObjectId) As Boolean
             id = If(pObjects.ContainsKey(objHandle.Value), New ObjectId(Me, objHandle.Value), ObjectId.Null)
             Return Not id.IsNull
@@ -122,7 +110,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             If rec Is Nothing Then Return ObjectId.Null
             Dim t As SymbolTable = pTables.Select(Function(i) CType(i.Resolve, SymbolTable)).First(Function(x) x.GetType Is rec.pOwner.Resolve.GetType)
             If t.Has(rec.Name) Then
-                map.Add(New IdPair(srcId, t(rec.Name), False, False, True))
+                map.Add(New IdPair(srcId, t(rec.Name), False))
                 Return t(rec.Name)
             End If
             t.Touch()
@@ -164,8 +152,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 pObjects(o.pH) = o
             Next
             pFilename = fileName
-        End Sub
-        Public Sub CloseInput(ByVal closeFile As Boolean)
         End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
@@ -246,9 +232,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Function Has(ByVal name As String) As Boolean
             Return Not Find(name).IsNull
         End Function
-        Public Function Has(ByVal id As ObjectId) As Boolean
-            Return pItems.Contains(id) AndAlso Not id.IsErased
-        End Function
         Default Public ReadOnly Property Item(ByVal name As String) As ObjectId
             Get
                 Dim RetVal As ObjectId = Find(name)
@@ -321,7 +304,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Const ModelSpace As String = "*Model_Space"
         Public Const PaperSpace As String = "*Paper_Space"
         Friend pEntities As New List(Of ObjectId)
-        Public Property Origin As Point3d
         Public Property Units As UnitsValue
         ''' <summary>file of an external reference ("" for a block of this drawing)</summary>
         Public Property PathName As String = ""

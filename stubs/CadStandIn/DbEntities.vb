@@ -45,7 +45,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Partial Public Class HyperLink
         Public Property Name As String = ""
         Public Property Description As String = ""
-        Public Property SubLocation As String = ""
         Public Overrides Function ToString() As String
             Return If(Description <> "", Description, Name)
         End Function
@@ -60,10 +59,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub Add(ByVal value As HyperLink)
             pEnt.Touch()
             pEnt.pLinks.Add(value)
-        End Sub
-        Public Sub RemoveAt(ByVal index As Integer)
-            pEnt.Touch()
-            pEnt.pLinks.RemoveAt(index)
         End Sub
         Public ReadOnly Property Count As Integer
             Get
@@ -106,22 +101,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 pLayer = CType(value.Resolve, SymbolTableRecord).Name
             End Set
         End Property
-        Public Property ColorIndex As Short
-            Get
-                Return Color.ColorIndex
-            End Get
-            Set(ByVal value As Short)
-                Color = Color.FromColorIndex(ColorMethod.ByAci, value)
-            End Set
-        End Property
         Public ReadOnly Property Hyperlinks As HyperLinkCollection
             Get
                 Return New HyperLinkCollection(Me)
-            End Get
-        End Property
-        Public ReadOnly Property BlockId As ObjectId
-            Get
-                Return OwnerId
             End Get
         End Property
         Public ReadOnly Property GeometricExtents As Extents3d
@@ -168,11 +150,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub New(ByVal pointer1 As Point3d, ByVal pointer2 As Point3d)
             StartPoint = pointer1 : EndPoint = pointer2
         End Sub
-        Public ReadOnly Property Length As Double
-            Get
-                Return StartPoint.DistanceTo(EndPoint)
-            End Get
-        End Property
         Friend Overrides Function BoxPoints() As IEnumerable(Of Point3d)
             Return {StartPoint, EndPoint}
         End Function
@@ -217,9 +194,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Partial Public Class AttributeDefinition
         Inherits DBText
         Public Property Tag As String = ""
-        Public Property Prompt As String = ""
-        Public Property Constant As Boolean
-        Public Property Invisible As Boolean
         Friend Overrides ReadOnly Property DxfName As String
             Get
                 Return "ATTDEF"
@@ -231,7 +205,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Partial Public Class AttributeReference
         Inherits DBText
         Public Property Tag As String = ""
-        Public Property Invisible As Boolean
         Friend pMText As MText
         Friend Overrides ReadOnly Property DxfName As String
             Get
@@ -253,7 +226,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Property
         ''' <summary>takes tag, value and text properties from the definition, placed by the block transform</summary>
         Public Sub SetAttributeFromBlock(ByVal attDef As AttributeDefinition, ByVal blockTransform As Matrix3d)
-            Tag = attDef.Tag : TextString = attDef.TextString : Invisible = attDef.Invisible
+            Tag = attDef.Tag : TextString = attDef.TextString
             Position = attDef.Position : AlignmentPoint = attDef.AlignmentPoint : Rotation = attDef.Rotation
             Height = attDef.Height : WidthFactor = attDef.WidthFactor
             HorizontalMode = attDef.HorizontalMode : VerticalMode = attDef.VerticalMode
@@ -277,8 +250,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property Location As Point3d
         Public Property Rotation As Double
         Public Property TextHeight As Double = 2.5
-        ''' <summary>width of the column, 0 = as wide as the longest line</summary>
-        Public Property Width As Double
         Friend Overrides ReadOnly Property DxfName As String
             Get
                 Return "MTEXT"
@@ -294,7 +265,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Private Shared ReadOnly Text_Codes As New System.Text.RegularExpressions.Regex("\\[ACFHQTW][^;]*;|\\[LlOoKk]|[{}]")
         Friend Overrides Function BoxPoints() As IEnumerable(Of Point3d)
             Dim lines() As String = Text.Split({vbCrLf}, StringSplitOptions.None)
-            Dim w As Double = If(Width > 0, Width, Math.Max(lines.Max(Function(l) l.Length), 1) * TextHeight * 0.7)
+            Dim w As Double = Math.Max(lines.Max(Function(l) l.Length), 1) * TextHeight * 0.7
             Dim h As Double = lines.Length * TextHeight * 5 / 3
             Return Box(Location, Rotation, w, h, h)
         End Function
@@ -302,7 +273,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Dim fx As Double, fy As Double
             Rotation = TurnAngle(Rotation, m, fx, fy)
             Location = Location.TransformBy(m)
-            TextHeight *= fy : Width *= fx
+            TextHeight *= fy
         End Sub
         Public Overrides Sub GetStretchPoints(ByVal stretchPoints As Point3dCollection)
             stretchPoints.Add(Location)
@@ -379,9 +350,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Property
         Public ReadOnly Property BlockTransform As Matrix3d
             Get
-                Dim o As Point3d = CType(pBlock.Resolve, BlockTableRecord).Origin
                 Return Matrix3d.Displacement(Point3d.Origin.GetVectorTo(Position)) * Matrix3d.Rotation(Rotation, Vector3d.ZAxis, Point3d.Origin) *
-                    Matrix3d.Scaling(ScaleFactors, Point3d.Origin) * Matrix3d.Displacement(o.GetVectorTo(Point3d.Origin))
+                    Matrix3d.Scaling(ScaleFactors, Point3d.Origin)
             End Get
         End Property
         Friend Overrides Function BoxPoints() As IEnumerable(Of Point3d)

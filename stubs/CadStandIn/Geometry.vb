@@ -25,15 +25,6 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Function DistanceTo(ByVal p As Point3d) As Double
             Return GetVectorTo(p).Length
         End Function
-        Public Shared Operator +(ByVal p As Point3d, ByVal v As Vector3d) As Point3d
-            Return New Point3d(p.X + v.X, p.Y + v.Y, p.Z + v.Z)
-        End Operator
-        Public Shared Operator -(ByVal p As Point3d, ByVal v As Vector3d) As Point3d
-            Return New Point3d(p.X - v.X, p.Y - v.Y, p.Z - v.Z)
-        End Operator
-        Public Shared Operator -(ByVal p As Point3d, ByVal q As Point3d) As Vector3d
-            Return q.GetVectorTo(p)
-        End Operator
         Public Shared Operator =(ByVal p As Point3d, ByVal q As Point3d) As Boolean
             Return p.X = q.X AndAlso p.Y = q.Y AndAlso p.Z = q.Z
         End Operator
@@ -115,11 +106,6 @@ Namespace Autodesk.AutoCAD.Geometry
                 Return pM
             End Get
         End Property
-        Public Shared ReadOnly Property Identity As Matrix3d
-            Get
-                Return New Matrix3d(Nothing)
-            End Get
-        End Property
         Friend Function Apply(ByVal x As Double, ByVal y As Double, ByVal z As Double, ByVal w As Double) As Point3d
             Dim a() As Double = M
             Return New Point3d(a(0) * x + a(1) * y + a(2) * z + a(3) * w,
@@ -162,13 +148,6 @@ Namespace Autodesk.AutoCAD.Geometry
 
     Partial Public Class Point3dCollection
         Inherits System.Collections.ObjectModel.Collection(Of Point3d)
-        Public Sub New()
-        End Sub
-        Public Sub New(ByVal pts() As Point3d)
-            For Each p As Point3d In pts
-                Add(p)
-            Next
-        End Sub
     End Class
 
 End Namespace

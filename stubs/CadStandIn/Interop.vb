@@ -11,16 +11,6 @@ Namespace Autodesk.AutoCAD.Interop
         Friend Sub New(ByVal doc As Document)
             pDoc = doc
         End Sub
-        Public ReadOnly Property FullName As String
-            Get
-                Return pDoc.Database.Filename
-            End Get
-        End Property
-        Public ReadOnly Property Name As String
-            Get
-                Return IO.Path.GetFileName(FullName)
-            End Get
-        End Property
         Public ReadOnly Property Blocks As AcadBlocks
             Get
                 Return New AcadBlocks(pDoc.Database)
@@ -60,16 +50,10 @@ Namespace Autodesk.AutoCAD.Interop.Common
         Private Function Table() As BlockTable
             Return CType(pDb.BlockTableId.Resolve, BlockTable)
         End Function
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Table.Count
-            End Get
-        End Property
-        ''' <summary>block by name or by index</summary>
+        ''' <summary>block by name</summary>
         Default Public ReadOnly Property Item(ByVal index As Object) As AcadBlock
             Get
-                If TypeOf index Is String Then Return New AcadBlock(Table()(CStr(index)))
-                Return New AcadBlock(Table.ElementAt(CInt(index)))
+                Return New AcadBlock(Table()(CStr(index)))
             End Get
         End Property
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
@@ -152,7 +136,7 @@ Namespace Autodesk.AutoCAD.Interop.Common
             CType(pId.Resolve, BlockTableRecord).AppendEntity(br)
             For Each id As ObjectId In CType(btrId.Resolve, BlockTableRecord)
                 Dim def As AttributeDefinition = TryCast(id.Resolve, AttributeDefinition)
-                If def IsNot Nothing AndAlso Not def.Constant Then
+                If def IsNot Nothing Then
                     Dim ar As New AttributeReference
                     ar.SetAttributeFromBlock(def, br.BlockTransform)
                     br.AttributeCollection.AppendAttribute(ar)
@@ -167,16 +151,6 @@ Namespace Autodesk.AutoCAD.Interop.Common
         Friend Sub New(ByVal id As ObjectId)
             pId = id
         End Sub
-        Public ReadOnly Property Name As String
-            Get
-                Return CType(pId.Resolve, BlockReference).Name
-            End Get
-        End Property
-        Public ReadOnly Property Handle As String
-            Get
-                Return Hex(pId.Handle.Value)
-            End Get
-        End Property
         Public Sub Delete()
             pId.Resolve.Erase()
         End Sub

@@ -3,6 +3,7 @@
 ''' marked and saved again; the tests change a copy of it and compare.
 ''' </summary>
 Public Class DorsaTraTests
+    Implements IDisposable
 
     Private ReadOnly pDir As String = IO.Path.Combine(IO.Path.GetTempPath, "DorsaTraTests_" & Guid.NewGuid.ToString("N"))
     Private ReadOnly pOrigFile As String = IO.Path.Combine(pDir, "orig.dwg")
@@ -19,6 +20,10 @@ Public Class DorsaTraTests
         db.SaveAs(pOrigFile)
         Assert.True(TORTERIO.DorsaTra.markEntitiesMS(db, ""))
         db.SaveAs(pOrigFile)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        IO.Directory.Delete(pDir, True)
     End Sub
 
     ''' <summary>copy of the marked original, opened as the current drawing</summary>

@@ -2,8 +2,14 @@
 ''' TORTERIOAcadTextLesbar.TextLesbar on drawings built here in the CAD stand-in's document manager.
 ''' </summary>
 Public Class TextLesbarTests
+    Implements IDisposable
 
     Private Const HalfPi As Double = Math.PI / 2
+    Private ReadOnly pCfgFiles As New List(Of String)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        pCfgFiles.ForEach(AddressOf IO.File.Delete)
+    End Sub
 
     ''' <summary>new active drawing with the given view twist</summary>
     Private Shared Function NewDoc(Optional ByVal Twist As Double = 0) As Document
@@ -13,8 +19,9 @@ Public Class TextLesbarTests
     End Function
 
     ''' <summary>config file with the lines, CR LF separated</summary>
-    Private Shared Function Cfg(ByVal ParamArray Lines() As String) As String
+    Private Function Cfg(ByVal ParamArray Lines() As String) As String
         Dim RetVal As String = IO.Path.GetTempFileName
+        pCfgFiles.Add(RetVal)
         IO.File.WriteAllText(RetVal, String.Join(vbCrLf, Lines) & vbCrLf)
         Return RetVal
     End Function
