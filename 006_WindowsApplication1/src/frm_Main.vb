@@ -38,6 +38,7 @@ Public Class frm_Main
                 End If
             Else
                 MsgBox("Diese Version ist nicht regstriert.", SellaRio.Critical, "Nicht registriert")
+                Me.Dispose()
                 End
             End If
         Catch ex As Exception

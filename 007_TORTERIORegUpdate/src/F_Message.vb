@@ -213,6 +213,7 @@ Partial Friend Class F_Message
 
         ' The result is Nothing after Cancel.
         doWebregister = frmWB.CodeInfo
+        frmWB.Dispose()
     End Function
 
     ''' <summary>
