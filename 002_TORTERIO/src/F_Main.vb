@@ -98,6 +98,8 @@ Public Class F_Main
     End Sub
 
     Private Sub TXT_WarningLayer_Name_TextChanged(sender As Object, e As EventArgs) Handles TXT_WarningLayer_Name.TextChanged
+        ' The designer's default text is set before the stored settings are read: it is not saved.
+        If Not Me.IsHandleCreated Then Exit Sub
         ' A blank name is never saved, so the previous layer name survives.
         If Me.TXT_WarningLayer_Name.Text.Trim.Length > 0 Then
             My.Settings.AppForm_WarningLayerName = Me.TXT_WarningLayer_Name.Text.Trim
@@ -111,6 +113,7 @@ Public Class F_Main
         End If
     End Sub
     Private Sub TXT_WarningLayer_ColorIndex_TextChanged(sender As Object, e As EventArgs) Handles TXT_WarningLayer_ColorIndex.TextChanged
+        If Not Me.IsHandleCreated Then Exit Sub
         ' Val of an empty box gives 0, which fails the 1 to 255 test, so clearing the box keeps
         ' the last stored index. For example "300" is rejected and "12" is stored as 12.
         Dim tmpValue As Integer = CInt(Val(Me.TXT_WarningLayer_ColorIndex.Text))

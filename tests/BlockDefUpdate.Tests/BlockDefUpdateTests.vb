@@ -1,6 +1,3 @@
-Imports TORTERIO
-Imports TORTERIO.BlockDefUpdateLoad
-
 ''' <summary>
 ''' BlockDefUpdate behind its dialog: drawings are built in the CAD stand-in, the block folder holds
 ''' newer definitions of VALVE (none of PUMP). One class, so the tests share settings and documents
@@ -14,12 +11,14 @@ Public Class BlockDefUpdateTests
 
     Public Sub New()
         IO.Directory.CreateDirectory(IO.Path.Combine(pDir, "blocks"))
-        ' newer VALVE: NAME taller and moved, SIZE without the _OMV suffix, a new TYPE
+        ' newer VALVE: NAME taller, moved and turned, SIZE without the _OMV suffix, a new TYPE
         Dim db As New Database(True, True)
         Using tr As Transaction = db.TransactionManager.StartTransaction
             Dim ms As BlockTableRecord = CType(tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
             ms.AppendEntity(New Line(Point3d.Origin, New Point3d(8, 8, 0)))
-            ms.AppendEntity(AttDef("NAME", "?", 3, 5, 0.8))
+            Dim NameDef As AttributeDefinition = AttDef("NAME", "?", 3, 5, 0.8)
+            NameDef.Rotation = 0.2
+            ms.AppendEntity(NameDef)
             ms.AppendEntity(AttDef("SIZE", "?", -3, 5, 0.8))
             ms.AppendEntity(AttDef("TYPE", "T1", -6, 5, 0.8))
             tr.Commit()
@@ -171,7 +170,7 @@ Public Class BlockDefUpdateTests
         Assert.Equal("V1", name.TextString)
         Assert.Equal(2.5, name.Height)
         Assert.Equal(0.8, name.WidthFactor, 9)
-        Assert.Equal(0.5, name.Rotation, 9)
+        Assert.Equal(0.7, name.Rotation, 9)
         ' new definition's (0,3) placed by the reference at (10,0) turned by 0.5
         Assert.True(name.Position.IsEqualTo(New Point3d(10 - 3 * Math.Sin(0.5), 3 * Math.Cos(0.5), 0)))
     End Sub
@@ -206,6 +205,7 @@ Public Class BlockDefUpdateTests
         Using f As New F_Main
             f.Show()
             Assert.Equal(pSet.AppForm_BlockBaseDir, f.TXT_BlockBaseDir.Text)
+            Assert.Equal({"WARN", "3"}, {f.TXT_WarningLayer_Name.Text, f.TXT_WarningLayer_ColorIndex.Text})
             For Each c As Windows.Forms.CheckBox In {f.CHK_SearchDir_IncludeSubDirs, f.CHK_UpdateAllDrawings, f.CHK_AttUpdate_Value, f.CHK_AttUpdate_TextHeight,
                                                    f.CHK_AttUpdate_TextScale, f.CHK_AttUpdate_TextPosition, f.CHK_AttUpdate_TextRotation}
                 c.Checked = Not c.Checked
