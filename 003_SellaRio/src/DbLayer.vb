@@ -164,16 +164,13 @@ Public Class DbLayer
         End If
     End Function
 
-    ''' <summary>
-    ''' The inner MAX covers the whole table, not only this file's rows, so the result is empty when
-    ''' another file holds a later LogDate.
-    ''' </summary>
     Public Shared Function GetLastSecondRowsFromDB(ByVal FileFullPath As String) As DataTable
         Return DataSource.RunQuery(String.Format("SELECT {0} 
 									 FROM {1} 
 									 WHERE {2} = '{3}' AND {4} >= (SELECT MAX({5}) 
-																						  FROM {6})
-									 ORDER BY {7} ASC", DataColumns, DC_TABLENAME, DC_FILEID, SqlText(FileFullPath), DC_LOGDATE, DC_LOGDATE, DC_TABLENAME, DC_LOGDATE))
+																						  FROM {6}
+																						  WHERE {8} = '{9}')
+									 ORDER BY {7} ASC", DataColumns, DC_TABLENAME, DC_FILEID, SqlText(FileFullPath), DC_LOGDATE, DC_LOGDATE, DC_TABLENAME, DC_LOGDATE, DC_FILEID, SqlText(FileFullPath)))
     End Function
 
     Public Shared Sub InsertFileIntoDB(ByVal Data As List(Of SqlParameter))

@@ -16,7 +16,7 @@ Public Class SellaRioTests
         Directory.Delete(pDir, True)
     End Sub
 
-    ''' <summary>An Autodesk log (TIMESTAMP, midnight, OUT, IN, DENIED, UNSUPPORTED) and a Bricsys log (year wrap, one minute).</summary>
+    ''' <summary>An Autodesk log (TIMESTAMP, midnight, OUT, IN, DENIED, UNSUPPORTED, ends on IN) and a Bricsys log (year wrap, one minute, later last date).</summary>
     Private Function WriteLogs() As String
         Dim tLogs = Directory.CreateDirectory(Path.Combine(pDir, "logs")).FullName
         File.WriteAllLines(Path.Combine(tLogs, "adsk.log"), {
@@ -27,7 +27,8 @@ Public Class SellaRioTests
             "23:56:00 (adskflex) DENIED: ""87545ACD_2020_0F"" carl@PC3  (Licensed number of users already reached. (-4,342:104 """"))",
             "23:58:00 (adskflex) IN: ""87545ACD_2020_0F"" alice@PC1",
             " 0:03:00 (adskflex) UNSUPPORTED: ""64300MAP_2020_0F"" (PORT_AT_HOST_PLUS   )  dave@PC4  (License server system does not support this feature.)",
-            " 0:05:00 (adskflex) DENIED: ""87545ACD_2020_0F"" erin@PC5  (Licensed number of users already reached. (-4,342:104 """"))"})
+            " 0:05:00 (adskflex) DENIED: ""87545ACD_2020_0F"" erin@PC5  (Licensed number of users already reached. (-4,342:104 """"))",
+            " 0:07:00 (adskflex) IN: ""87545ACD_2020_0F"" bob@PC2"})
         File.WriteAllLines(Path.Combine(tLogs, "brics.log"), {
             "12/30 10:00 (bricsys) Server started",
             "12/30 10:00 (bricsys) OUT: 12345BricsCAD Pro  anna@PC7",
@@ -83,10 +84,15 @@ Public Class SellaRioTests
         Assert.Equal({1, 2, 3}, {"anna", "ben", "cleo"}.Select(Function(u) CInt(Row(t, "OUT", u)("LicensesInUse"))))
         Assert.Equal(New Date(tYear + 1, 1, 2, 11, 0, 0), CDate(Row(t, "IN", "anna")("LogDate")))
         Assert.Equal("Bricsys", Row(t, "IN", "anna")("Source"))
-        ' Reading the same folder again stores nothing twice.
+        ' Reading the same folder again stores nothing twice, though each file ends on an IN line;
+        ' a line appended to a file adds its row.
         LogToDB.OptimizedLogAll(tLogs)
         Assert.Equal(t.Rows.Count, Actions().Rows.Count)
         Assert.Equal(2, DbLayer.DataSource.RunQuery("SELECT FileID FROM " & DbLayer.FLC_TABLENAME).Rows.Count)
+        File.AppendAllLines(Path.Combine(tLogs, "adsk.log"), {" 0:09:00 (adskflex) OUT: ""87545ACD_2020_0F"" fred@PC6"})
+        LogToDB.OptimizedLogAll(tLogs)
+        Assert.Equal(t.Rows.Count + 1, Actions().Rows.Count)
+        Assert.Equal(1, CInt(Row(Actions(), "OUT", "fred")("LicensesInUse")))
     End Sub
 
     <Fact>
@@ -110,7 +116,12 @@ Public Class SellaRioTests
         ReadAndUploadLicense(WriteLicense())
         LogToDB.OptimizedLogAll(WriteLogs())
         Dim tOut = pDir & Path.DirectorySeparatorChar
-        ExportToExcel(tOut, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Template", "Template.xlsx"))
+        ExportToExcel(tOut, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Template", "Template.xltm"))
+        ' A macro-enabled template gives a macro-enabled workbook, as the .xlsm name says.
+        Using tZip As New Compression.ZipArchive(File.OpenRead(Path.Combine(pDir, "LicenseReport.xlsm"))),
+              tTypes As New StreamReader(tZip.GetEntry("[Content_Types].xml").Open)
+            Assert.Contains("application/vnd.ms-excel.sheet.macroEnabled.main+xml", tTypes.ReadToEnd)
+        End Using
         Using tXl As New ExcelPackage(New FileInfo(Path.Combine(pDir, "LicenseReport.xlsm")))
             Dim tData = tXl.Workbook.Worksheets("Data")
             Assert.Equal("AppID", tData.Cells(1, 3).Value)
@@ -125,7 +136,7 @@ Public Class SellaRioTests
 
     <Fact>
     Public Sub WriteModeWithoutRowsWritesNoFile()
-        ExportToExcel(pDir & Path.DirectorySeparatorChar, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Template", "Template.xlsx"))
+        ExportToExcel(pDir & Path.DirectorySeparatorChar, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Template", "Template.xltm"))
         Assert.False(File.Exists(Path.Combine(pDir, "LicenseReport.xlsm")))
     End Sub
 
