@@ -19,6 +19,9 @@ Public Class F_Main
 
         If My.Settings.AppForm_WarningLayerName.Length > 0 Then
             Me.TXT_WarningLayer_Name.Text = My.Settings.AppForm_WarningLayerName
+        Else
+            ' A blank stored name (Mono saves an unchanged setting as empty) takes the name shown.
+            My.Settings.AppForm_WarningLayerName = Me.TXT_WarningLayer_Name.Text
         End If
         ' An index outside 1 to 255 leaves the designer default "1".
         If My.Settings.AppForm_WarningLayerColorIndex > 0 AndAlso My.Settings.AppForm_WarningLayerColorIndex < 256 Then

@@ -80,7 +80,8 @@ Namespace TORTERIOTools
 
         ''' <summary>
         ''' Shows the messages after AfterID of the given kind (All: every kind) in a message box;
-        ''' where no window can be shown they go to the console.
+        ''' where no window can be shown they go to the console. WithIDs and ClearShown are kept for
+        ''' the callers' signature and do nothing.
         ''' </summary>
         ''' <returns>the text shown</returns>
         Public Shared Function MessagesShow(ByVal AfterID As Long, Optional ByVal MsgType As MsgTypes = MsgTypes.All,
@@ -88,10 +89,9 @@ Namespace TORTERIOTools
                                             Optional ByVal ClearShown As Boolean = False) As String
             Dim RetVal As String = ""
             SyncLock pMessages
-                For Each Msg As Message In pMessages.ToArray
+                For Each Msg As Message In pMessages
                     If Msg.ID > AfterID AndAlso (MsgType = MsgTypes.All OrElse Msg.MsgType = MsgType) Then
-                        RetVal &= If(WithIDs, Msg.ID & ": ", "") & Msg.Text & vbCrLf
-                        If ClearShown Then pMessages.Remove(Msg)
+                        RetVal &= Msg.Text & vbCrLf
                     End If
                 Next
             End SyncLock

@@ -238,6 +238,17 @@ Public Class BlockDefUpdateTests
             pSet.Reload()
             Assert.Equal(pDir, pSet.AppForm_BlockBaseDir)
         End Using
+
+        ' The run after a run with the defaults, whose save left the unchanged name blank (Mono): a
+        ' failing reference still goes to the warning layer the dialog shows.
+        pSet.AppForm_WarningLayerName = ""
+        Using f As New F_Main
+            f.Show()
+            f.CMD_Start.PerformClick()
+        End Using
+        Dim doc As Document = OpenDrawing("A.dwg")
+        Assert.True(BlockDefUpdateMain.doUpdate(doc.Database.Filename))
+        Assert.Equal("TORTERIO_BlockDefUpdate_Warning", Refs(doc)(1).Item1.Layer)
     End Sub
 
 End Class
