@@ -27,7 +27,8 @@ Public Class frm_Main
                         'Set first Lang if no Lang was selected
                         Me.cbSprachen.SelectedValue = DirectCast(Me.cbSprachen.DataSource, DataTable).Rows(0)(Me.cbSprachen.ValueMember)
                     Else
-                        Me.cbSprachen.SelectedValue = My.Settings.SelLanguage
+                        ' The stored text is handed on as the number type of the LA_NR values.
+                        Me.cbSprachen.SelectedValue = CLng(My.Settings.SelLanguage)
                     End If
                     m_EnableEvents = True
                     cbSprachen_SelectedValueChanged(Me, EventArgs.Empty)
@@ -379,6 +380,7 @@ Public Class frm_Main
         Catch ex As Exception
             MsgBox("Fehler beim speichern in die Datenbank." & vbCrLf & ex.Message, SellaRio.Critical Or SellaRio.OkOnly, "Unerwarteter Fehler")
         End Try
+        new_langForm.Dispose()
     End Sub
 
     Private Sub ckbFilterEmpty_CheckedChanged(sender As Object, e As System.EventArgs)
@@ -438,6 +440,7 @@ Public Class frm_Main
                 ' Later queries use the new connection string. The grid is not reloaded here.
                 pTranslationDB = New ISHDB(My.Settings.ConnectionStr)
             End If
+            new_SettingsForm.Dispose()
         Catch ex As Exception
             Debug.Print("Error setting ConnectionString")
         End Try

@@ -35,6 +35,19 @@ Public Class FrmMainTests
     End Sub
 
     <Fact>
+    Public Sub ChosenLanguage_ComesBackSelectedAtTheNextStart()
+        Dim frm As frm_Main = OpenMain(pConn)
+        frm.cbSprachen.SelectedIndex = 1
+        CallPrivate(frm, "Form1_FormClosed", frm, New FormClosedEventArgs(CloseReason.UserClosing))
+        frm.Dispose()
+        Settings.Reload()
+
+        frm = OpenMain()
+        Assert.Equal("Englisch", frm.cbSprachen.Text)
+        Assert.Equal({"1", "5", "2"}, Grid(frm).DefaultView.Cast(Of DataRowView).Select(Function(r) r("WB_NR").ToString))
+    End Sub
+
+    <Fact>
     Public Sub Filter_KeepsOnlyRowsWhoseSelectedLanguageMatches()
         Dim frm As frm_Main = OpenMain(pConn)
         Settings.astxtFilter = "haus*"

@@ -48,13 +48,15 @@ Friend Module TestEnv
     ''' <summary>
     ''' frm_Main as its Load leaves it once TORTERIO_isregistered has passed: the steps after the
     ''' check, in the same order, on the same private members. The check itself is not touched. A
-    ''' message box on the way fails the test.
+    ''' message box on the way fails the test. Without strConn it starts from the stored settings.
     ''' </summary>
-    Friend Function OpenMain(strConn As String) As frm_Main
-        Settings.ConnectionStr = strConn
-        Settings.SelLanguage = ""
-        Settings.astxtFilter = "*"
-        Settings.asFilterActive = False
+    Friend Function OpenMain(Optional strConn As String = Nothing) As frm_Main
+        If strConn IsNot Nothing Then
+            Settings.ConnectionStr = strConn
+            Settings.SelLanguage = ""
+            Settings.astxtFilter = "*"
+            Settings.asFilterActive = False
+        End If
         Dim frm As New frm_Main
         Assert.Empty(RunWithDialogs(
             Sub()
@@ -63,7 +65,11 @@ Friend Module TestEnv
                 frm.dgv.AutoGenerateColumns = False
                 CallPrivate(frm, "FillLangCombo")
                 SetField(frm, "m_EnableEvents", False)
-                frm.cbSprachen.SelectedValue = DirectCast(frm.cbSprachen.DataSource, DataTable).Rows(0)(frm.cbSprachen.ValueMember)
+                If Settings.SelLanguage = "" AndAlso frm.cbSprachen.DataSource IsNot Nothing Then
+                    frm.cbSprachen.SelectedValue = DirectCast(frm.cbSprachen.DataSource, DataTable).Rows(0)(frm.cbSprachen.ValueMember)
+                Else
+                    frm.cbSprachen.SelectedValue = CLng(Settings.SelLanguage)
+                End If
                 SetField(frm, "m_EnableEvents", True)
                 CallPrivate(frm, "cbSprachen_SelectedValueChanged", frm, EventArgs.Empty)
             End Sub))
