@@ -168,6 +168,7 @@ Partial Public Class DorsaTra
                         getModelSpace(TrActOut, DiffDB, OpenMode.ForWrite)
 
                     Dim tr As Boolean = copyEntsToDiffDB(ResIDs, tMS, EntColors(0), Nothing)
+                    If Not tr Then Exit Try
 
                 End If
 
@@ -180,6 +181,7 @@ Partial Public Class DorsaTra
                     ' ResEntsMod is passed so each modified copy gets its changed property lines
                     ' as hyperlink descriptions.
                     Dim tr As Boolean = copyEntsToDiffDB(ResIDsMod, tMS, EntColors(1), ResEntsMod)
+                    If Not tr Then Exit Try
 
                 End If
 
@@ -192,6 +194,7 @@ Partial Public Class DorsaTra
                     ' Erased IDs belong to OrigDB, because those entities are gone from the
                     ' current drawing; they are cloned from the original.
                     Dim tr As Boolean = copyEntsToDiffDB(ResIDsErased, tMS, EntColors(2), Nothing)
+                    If Not tr Then Exit Try
 
                 End If
 
@@ -814,6 +817,8 @@ Partial Public Class DorsaTra
                     TrAct.Commit()
 
                 End If
+            Else
+                RetVal = False
             End If
         Catch ex As Exception
             TORTERIOTools.TORTERIOMessaging.MessageAdd("unknown Error", _
@@ -974,6 +979,7 @@ Partial Public Class DorsaTra
         ' Element 2 ends up at buffer index 5, which is where getMarkDetail1 looks for the file
         ' name. Its "00" plus separator prefix must stay exactly 5 characters.
         retVal(2) = "00" & EEDFieldNameSep & AcadDocDB.Filename
+        retVal(3) = EEDFieldNameSep
         ' Field 01 holds the drawing's last update time as an OLE Automation date number,
         ' formatted with the current culture.
         retVal(4) = "01" & EEDFieldNameSep & AcadDocDB.Tduupdate.ToOADate.ToString

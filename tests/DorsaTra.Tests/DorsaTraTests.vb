@@ -67,6 +67,7 @@ Public Class DorsaTraTests
     Public Sub UnchangedMarkedCopyReportsNothingAndNamesItsOriginal()
         Dim Curr As Database = OpenCopy(New Database(False, True))
         Assert.Equal(pOrigFile, TORTERIO.DorsaTra.getOrigDwgName(Curr))
+        Edit(Curr, Sub(tr, ms) Assert.DoesNotContain(Nothing, TextOf(tr, ms, "A").XData.AsArray.Select(Function(tv) tv.Value)))
         Dim Diff As New Database(True, True)
         Dim Report As String = Nothing
         Assert.True(Compare(Curr, Diff, pColors, Report))
