@@ -42,8 +42,9 @@ Public Class BlockDefUpdateLoad
             Dim AcadDoc_UpcateList As New Collection
             If My.Settings.AppForm_UpdateAllDrawings Then
               For Each AcadDoc As Autodesk.AutoCAD.ApplicationServices.Document In TORTERIOAcadConn.TORTERIOAcConn.AcadDocCOLL
-                ' Keyed by file name. Each drawing is found again by that name in doUpdate.
-                AcadDoc_UpcateList.Add(AcadDoc.Database.Filename, AcadDoc.Database.Filename)
+                ' Keyed by file name. Each drawing is found again by that name in doUpdate, so
+                ' of several drawings with one name only the first is taken.
+                If Not AcadDoc_UpcateList.Contains(AcadDoc.Database.Filename) Then AcadDoc_UpcateList.Add(AcadDoc.Database.Filename, AcadDoc.Database.Filename)
               Next
             Else
               AcadDoc_UpcateList.Add(TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current.Database.Filename, TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current.Database.Filename)
@@ -71,6 +72,7 @@ Public Class BlockDefUpdateLoad
       Finally
         ' Clears the block file cache so the next run rescans the folder.
         BlockDefUpdateMain.myFinalize()
+        If FMain IsNot Nothing Then FMain.Dispose()
       End Try
       '##### Messages to End-User
       If LastMsgId < TORTERIOTools.TORTERIOMessaging.MessagesLastID() Then

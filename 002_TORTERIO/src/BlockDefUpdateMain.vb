@@ -228,9 +228,9 @@ Public Class BlockDefUpdateMain
                     End If
                   Next
                 Else
-                  ' A block without attribute definitions counts as failed for every reference,
-                  ' which moves all of them to the warning layer.
-                  AttUpdateOK = False
+                  ' A block without attribute definitions has nothing to update, so its
+                  ' references stay on their layer.
+                  AttUpdateOK = True
                 End If
 
                 If Not AttUpdateOK Then

@@ -120,11 +120,18 @@ Public Class BlockDefUpdateTests
         Dim doc As Document = OpenDrawing("A.dwg")
         Dim before As List(Of Tuple(Of BlockReference, Dictionary(Of String, AttributeReference))) = Refs(doc)
         Dim oldPos As Point3d = before(0).Item2("NAME").Position
+        ' a newer PUMP without attribute definitions
+        Dim pump As New Database(True, True)
+        Using tr As Transaction = pump.TransactionManager.StartTransaction
+            CType(tr.GetObject(pump.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(New Line(Point3d.Origin, New Point3d(6, 6, 0)))
+            tr.Commit()
+        End Using
+        pump.SaveAs(IO.Path.Combine(pDir, "blocks", "PUMP.DWG"))
 
         Assert.True(BlockDefUpdateMain.doUpdate(doc.Database.Filename))
 
-        ' VALVE has a file and is redefined, PUMP has none and keeps its definition
         Assert.Equal(New Point3d(8, 8, 0), LineEnd(doc, "VALVE"))
+        Assert.Equal(New Point3d(6, 6, 0), LineEnd(doc, "PUMP"))
         Dim r As List(Of Tuple(Of BlockReference, Dictionary(Of String, AttributeReference))) = Refs(doc)
         Assert.Equal(3, r.Count)
         ' values survive; the chosen height comes from the new definition, position, rotation and width stay
@@ -144,7 +151,7 @@ Public Class BlockDefUpdateTests
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction
             Assert.Equal(3S, CType(tr.GetObject(r(1).Item1.LayerId, OpenMode.ForRead), LayerTableRecord).Color.ColorIndex)
         End Using
-        ' PUMP reference untouched
+        ' PUMP has no attribute definitions left: its reference is not warned and keeps its attribute
         Assert.Equal("0", r(2).Item1.Layer)
         Assert.Equal(New String() {"NAME"}, r(2).Item2.Keys.ToArray)
         Assert.Equal("P1", r(2).Item2("NAME").TextString)
@@ -194,6 +201,8 @@ Public Class BlockDefUpdateTests
 
             pSet.AppForm_UpdateAllDrawings = True
             Dim c As Document = OpenDrawing("C.dwg")
+            ' a second open drawing of the same file name
+            OpenDrawing("C.dwg")
             b.SendStringToExecute("TORTERIO_BlockDefUpdate", True, False, False)
             Assert.Equal(New Point3d(8, 8, 0), LineEnd(a, "VALVE"))
             Assert.Equal(New Point3d(8, 8, 0), LineEnd(c, "VALVE"))
