@@ -16,7 +16,7 @@ Module ExcelExport
     ''' </summary>
     Public Sub ExportToExcel(outputPath As String, templatePath As String)
         LogHandler.LogInfo(GetType(ExcelExport), "ExcelExport Started.")
-        If Path.GetFileName(outputPath) = String.Empty Then
+        If outputPath <> String.Empty AndAlso Path.GetFileName(outputPath) = String.Empty Then
             If Not outputPath.Last() = "\" Then
                 outputPath = outputPath & "\"
             End If
@@ -36,9 +36,9 @@ Module ExcelExport
         End Try
 
         ' If the first product row's AppID starts with "Unsupported" or "Denied", the fuller
-        ' GetExcelData result is used. The 11-character check keeps Substring in range.
-        If dt IsNot Nothing AndAlso dt.Rows.Count > 0 AndAlso dt.Rows(0).Item("AppID").ToString().Length >= "Unsupported".Count Then
-            If dt.Rows(0).Item("AppID").ToString().Substring(0, "Unsupported".Count) = "Unsupported" OrElse dt.Rows(0).Item("AppID").ToString().Substring(0, "Denied".Count) = "Denied" Then
+        ' GetExcelData result is used. The length check takes the shorter prefix, "Denied".
+        If dt IsNot Nothing AndAlso dt.Rows.Count > 0 AndAlso dt.Rows(0).Item("AppID").ToString().Length >= "Denied".Count Then
+            If dt.Rows(0).Item("AppID").ToString().StartsWith("Unsupported") OrElse dt.Rows(0).Item("AppID").ToString().StartsWith("Denied") Then
                 dt = dtOPL
             End If
         End If

@@ -211,11 +211,10 @@ Module LogToDB
                 Dim UsedDateTime As Nullable(Of DateTime) = Nothing 'Start at 0
                 LogHandler.LogInfo(GetType(LogToDB), "Getting " & Path.GetFileName(tAFile) & "'s FileID from DB")
                 Try
-                    ' If the lookup throws, FileID keeps the previous file's value, or 0 for the
-                    ' first file.
+                    ' If the lookup throws, the run stops, so no row takes another file's FileID.
                     FileID = GetCurrFileIDFromDB(tAFile)
                 Catch any As Exception
-
+                    Throw
                 End Try
                 Try
                     LastSecondFromDB = GetLastSecondFromDB(FileID)
@@ -233,10 +232,10 @@ Module LogToDB
                 End Try
 
                 ' The vendor is decided by the first line only. If that line has neither marker,
-                ' currCAD keeps the value from the previous file.
-                If myarr.FirstOrDefault.Contains(WHAT_A_LOGFILE_HAS_TO_CONTAIN_TO_BE_CONSIDERED_AUTOCAD) Then
+                ' or the file is empty, currCAD keeps the value from the previous file.
+                If myarr.FirstOrDefault?.Contains(WHAT_A_LOGFILE_HAS_TO_CONTAIN_TO_BE_CONSIDERED_AUTOCAD) Then
                     currCAD = "Autodesk"
-                ElseIf myarr.FirstOrDefault.Contains(WHAT_A_LOGFILE_HAS_TO_CONTAIN_TO_BE_CONSIDERED_BRICSCAD) Then
+                ElseIf myarr.FirstOrDefault?.Contains(WHAT_A_LOGFILE_HAS_TO_CONTAIN_TO_BE_CONSIDERED_BRICSCAD) Then
                     currCAD = "Bricsys"
                 End If
                 ' This must run before any line of the file is split, because ElemIdx still holds
@@ -281,7 +280,7 @@ Module LogToDB
                         End If
                         Dim success As Boolean = True
                         ' If the time token does not start with a digit, success stays True and
-                        ' LineDT keeps its default value.
+                        ' LineDT keeps its default value, which takes no midnight step.
                         If Char.IsNumber(items.GetValue(ElemIdx.TIME).Chars(0)) Then
                             success = DateTime.TryParse(String.Format("{0} {1}", YYYY_MM_DD.ToString, items.GetValue(ElemIdx.TIME).ToString), LineDT)
                         End If
@@ -290,7 +289,7 @@ Module LogToDB
                         ' has passed. The date is moved one day on, and the prefix is rewritten
                         ' for the lines that follow. Example: AsOf 23:58 followed by a line at
                         ' 00:03 puts that line on the next day.
-                        If LineDT.Hour < AsOf.Hour Then
+                        If LineDT <> Nothing AndAlso LineDT.Hour < AsOf.Hour Then
                             LineDT = LineDT.AddDays(1)
                             YYYY_MM_DD.Clear()
                             YYYY_MM_DD.Append(String.Format("{0}-{1}-{2}", LineDT.Year, LineDT.Month, LineDT.Day))
@@ -593,9 +592,7 @@ Module LogToDB
                             End If
                         End If
                     Next
-                    ' This scan goes back only to index 1, so the row at index 0 is never
-                    ' compared.
-                    For iiii As Object = tIndexNow To 1 Step -1 'Same thing I did earlier, but backwards and one second earlier.
+                    For iiii As Object = tIndexNow To 0 Step -1 'Same thing I did earlier, but backwards and one second earlier.
                         Dim tRowOther As DataRow = spookedDT.Rows(iiii)
                         If CDate(tRowOther.Item("LogDate")) < rowLogDate.AddSeconds(-1) Then 'This should get done anyway because it will break if the time is over. but could return true
                             Exit For
@@ -628,7 +625,7 @@ Module LogToDB
                 Dim tCountUwU As Object = OurPredecessorsDatabaseTableItemsAsDataTableWithTheSameColumnLayoutAsOurThings.Rows.Count - 1
                 If tCountUwU >= 1 Then
                     If CancelOut.ContainsKey(tAppIDAlt) Then
-                        If CancelOut(tAppIDAlt)("AppID") <> "Warning" Then
+                        If CancelOut(tAppIDAlt)("Action") <> "Warning" Then
                             tBackup = CancelOut(tAppIDAlt)("LogDate") 'maybe changed
                             ' The replaced row is kept so CreateDummy can copy its LicensesInUse.
                             ' This variable belongs to the whole sub and is never cleared between
@@ -708,9 +705,10 @@ Module LogToDB
                 End If
             Catch ex5 As Exception
                 ' The transaction spans all files, so one failed send rolls back everything.
-                ' ErrorFlag keeps the final commit from running.
+                ' ErrorFlag keeps the final commit from running, and the error goes to the caller.
                 RollbackTransacion()
                 ErrorFlag = True
+                Throw
             End Try
 
             LogHandler.LogInfo(GetType(LogToDB), "Finished Computing all Files.")

@@ -16,7 +16,7 @@ Public Class SellaRioTests
         Directory.Delete(pDir, True)
     End Sub
 
-    ''' <summary>An Autodesk log (TIMESTAMP, midnight, OUT, IN, DENIED, UNSUPPORTED, ends on IN) and a Bricsys log (year wrap, one minute, later last date).</summary>
+    ''' <summary>An Autodesk log (TIMESTAMP, a line without time, midnight, OUT, IN, DENIED, UNSUPPORTED, ends on IN), a Bricsys log (year wrap, one minute, later last date) and an empty log.</summary>
     Private Function WriteLogs() As String
         Dim tLogs = Directory.CreateDirectory(Path.Combine(pDir, "logs")).FullName
         File.WriteAllLines(Path.Combine(tLogs, "adsk.log"), {
@@ -25,6 +25,7 @@ Public Class SellaRioTests
             "23:55:00 (adskflex) OUT: ""87545ACD_2020_0F"" alice@PC1",
             "23:56:00 (adskflex) OUT: ""87545ACD_2020_0F"" bob@PC2",
             "23:56:00 (adskflex) DENIED: ""87545ACD_2020_0F"" carl@PC3  (Licensed number of users already reached. (-4,342:104 """"))",
+            "    (adskflex) Removing clients of children",
             "23:58:00 (adskflex) IN: ""87545ACD_2020_0F"" alice@PC1",
             " 0:03:00 (adskflex) UNSUPPORTED: ""64300MAP_2020_0F"" (PORT_AT_HOST_PLUS   )  dave@PC4  (License server system does not support this feature.)",
             " 0:05:00 (adskflex) DENIED: ""87545ACD_2020_0F"" erin@PC5  (Licensed number of users already reached. (-4,342:104 """"))",
@@ -35,6 +36,7 @@ Public Class SellaRioTests
             "12/30 10:00 (bricsys) OUT: 12345BricsCAD Pro  ben@PC8",
             "12/30 10:00 (bricsys) OUT: 12345BricsCAD Pro  cleo@PC9",
             "01/02 11:00 (bricsys) IN: 12345BricsCAD Pro  anna@PC7"})
+        File.WriteAllText(Path.Combine(tLogs, "empty.log"), "")
         Return tLogs
     End Function
 
@@ -88,7 +90,7 @@ Public Class SellaRioTests
         ' a line appended to a file adds its row.
         LogToDB.OptimizedLogAll(tLogs)
         Assert.Equal(t.Rows.Count, Actions().Rows.Count)
-        Assert.Equal(2, DbLayer.DataSource.RunQuery("SELECT FileID FROM " & DbLayer.FLC_TABLENAME).Rows.Count)
+        Assert.Equal(3, DbLayer.DataSource.RunQuery("SELECT FileID FROM " & DbLayer.FLC_TABLENAME).Rows.Count)
         File.AppendAllLines(Path.Combine(tLogs, "adsk.log"), {" 0:09:00 (adskflex) OUT: ""87545ACD_2020_0F"" fred@PC6"})
         LogToDB.OptimizedLogAll(tLogs)
         Assert.Equal(t.Rows.Count + 1, Actions().Rows.Count)
