@@ -124,6 +124,7 @@ Public Class ISHDB
 
                 Dim result As New DataTable()
                 adapter.Fill(result)
+                command.Dispose()
 
                 Return result
             Else
@@ -172,6 +173,7 @@ Public Class ISHDB
 
                 Dim result As New DataTable()
                 adapter.Fill(result)
+                command.Dispose()
 
                 Return result
             Else
@@ -204,6 +206,7 @@ Public Class ISHDB
                     End If
 
                     val = command.ExecuteScalar()
+                    command.Dispose()
 
                 Else
                     val = Nothing
@@ -245,6 +248,7 @@ Public Class ISHDB
                     End If
 
                     val = command.ExecuteNonQuery()
+                    command.Dispose()
 
                 Else
                     Return 0
@@ -278,7 +282,7 @@ Public Class ISHDB
 
     Public Function TestConnection() As String
         Try
-            createConn(True)
+            If Not createConn(True) Then Return "Error connecting to database '" & pConnstr & "'"
             Return ""
         Catch ex As Exception
             Return ex.ToString
@@ -317,6 +321,7 @@ Public Class ISHDB
         Next
 
         command.ExecuteNonQuery()
+        command.Dispose()
     End Sub
 
     ''' <summary>

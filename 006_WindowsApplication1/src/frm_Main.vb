@@ -43,6 +43,7 @@ Public Class frm_Main
                 End
             End If
         Catch ex As Exception
+            MsgBox("Fehler beim Laden" & vbCrLf & vbCrLf & ex.ToString, SellaRio.Critical Or SellaRio.OkOnly, "Unerwarteter Fehler")
         End Try
     End Sub
 
@@ -328,6 +329,7 @@ Public Class frm_Main
             MsgBox("Fehler beim Speichern in die Datenbank" & vbCrLf & vbCrLf & ex.ToString, SellaRio.Critical Or SellaRio.OkOnly, "Unerwarteter Fehler")
         Finally
             pTranslationDB.CloseConnection()
+            Me.dgv.ResumeLayout()
         End Try
 
 #End Region

@@ -36,9 +36,9 @@ Public Class frm_NewLanguage
                 e.Handled = True
         End Select
 
-        ' Length is read before the key lands, so five characters fit; after that every key,
-        ' backspace too, is dropped.
-        If tbKurzbez.Text.Length > 4 Then
+        ' Length is read before the key lands, so three characters fit; after that every key
+        ' but backspace is dropped.
+        If tbKurzbez.Text.Length > 2 AndAlso Asc(e.KeyChar) <> 8 Then
             e.Handled = True
         End If
     End Sub

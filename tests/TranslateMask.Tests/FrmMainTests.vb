@@ -89,11 +89,19 @@ Public Class FrmMainTests
     <Fact>
     Public Sub NewLanguage_IsInsertedWithMaxNumberPlusOneAndGetsItsColumn()
         Dim frm As frm_Main = OpenMain(pConn)
+        Dim lstHandled As New List(Of Boolean)
         Dim lstMessages As List(Of String) = RunWithDialogs(
             Sub() CallPrivate(frm, "btnNewLanguage_Click", frm, EventArgs.Empty),
             Function(f)
                 Dim frmNew As frm_NewLanguage = TryCast(f, frm_NewLanguage)
                 If frmNew Is Nothing Then Return False
+                ' the short name takes three letters; backspace still corrects it
+                frmNew.tbKurzbez.Text = "ITA"
+                For Each cKey As Char In {"X"c, ChrW(8)}
+                    Dim eKey As New KeyPressEventArgs(cKey)
+                    CallPrivate(frmNew, "tbKurzbez_KeyPress", frmNew.tbKurzbez, eKey)
+                    lstHandled.Add(eKey.Handled)
+                Next
                 frmNew.tbSprache.Text = "Italienisch"
                 frmNew.tbKurzbez.Text = "IT"
                 frmNew.OK_Button.PerformClick()
@@ -101,6 +109,7 @@ Public Class FrmMainTests
             End Function)
 
         Assert.Empty(lstMessages)
+        Assert.Equal({True, False}, lstHandled)
         Assert.Equal("Italienisch", Query(pConn, "SELECT LA_Lang FROM Lang WHERE LA_NR = 8 AND LA_Kurz = 'IT'"))
         Assert.Equal(4, DirectCast(frm.cbSprachen.DataSource, DataTable).Rows.Count)
         Assert.Equal("Italienisch", frm.dgv.Columns("col8").HeaderText)
@@ -156,5 +165,12 @@ Public Class ISHDBTests
     Public Sub RunQuery_ExecuteNonQuery_GivesMinusOneOnBadSQL()
         Assert.Equal(-1, pDB.RunQuery_ExecuteNonQuery("UPDATE NoSuchTable SET X = 1", Nothing))
         Assert.Equal(3, pDB.RunQuery_ExecuteNonQuery("UPDATE Knowhow SET WB_Text = WB_Text WHERE WB_NR = 1", Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub TestConnection_ReportsADatabaseThatIsGone()
+        Assert.Equal("", pDB.TestConnection)
+        DeleteDatabase(pConn)
+        Assert.StartsWith("Error connecting to database", pDB.TestConnection)
     End Sub
 End Class
