@@ -238,8 +238,8 @@ Public Class TORTERIOTypeDesc
 
         ' Add Property with basic code
         AddProperty(Name, DisplayName, PropType, Description, Value, Category, StrArr, IDArr, isReadOnly)
-        ' Set a custom TypeConverter
-        pTypeConverters.Item(pTypeConverters.Count - 1) = MyTypeConverter
+        ' Set a custom TypeConverter on the named property, new or already there
+        pTypeConverters.Item(pPropTable.Columns.IndexOf(Name)) = MyTypeConverter
 
     End Sub
 
@@ -257,8 +257,8 @@ Public Class TORTERIOTypeDesc
 
         ' Add Property with basic code
         AddProperty(Name, DisplayName, PropType, Description, Value, Category, StrArr, IDArr, isReadOnly)
-        ' Set a custom Editor
-        pEditors.Item(pEditors.Count - 1) = Editor
+        ' Set a custom Editor on the named property, new or already there
+        pEditors.Item(pPropTable.Columns.IndexOf(Name)) = Editor
 
     End Sub
 
@@ -505,9 +505,9 @@ Public Class TORTERIOTypeDesc
         Public Overloads Overrides Function ConvertTo(ByVal context As ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object, ByVal destinationType As System.Type) As Object
             ' Boolean can be interpreted as a String
             Dim strRet As Boolean
-            ' Boolean.TryParse accepts "True" or "False" in any case. DBNull, Nothing-like text or
-            ' "1" leave strRet False and show "Nein".
-            If Not IsDBNull(value) Then strRet = Boolean.TryParse(value.ToString, Nothing)
+            ' Boolean.TryParse accepts "True" or "False" in any case. DBNull, Nothing, Nothing-like
+            ' text or "1" leave strRet False and show "Nein".
+            If Not IsDBNull(value) AndAlso Not value Is Nothing Then strRet = Boolean.TryParse(value.ToString, Nothing)
 
             If strRet Then
                 ' The result is always a String, whatever destinationType was asked for.

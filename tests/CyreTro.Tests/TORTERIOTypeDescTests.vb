@@ -70,6 +70,7 @@ Public Class TORTERIOTypeDescTests
 
         Assert.Equal("Ja", Conv.ConvertToString(True))
         Assert.Equal("Nein", Conv.ConvertToString(False))
+        Assert.Equal("Nein", Conv.ConvertToString(Nothing))
         Assert.Equal(True, Conv.ConvertFromString("ja"))
         Assert.Equal(False, Conv.ConvertFromString("Nein"))
     End Sub
@@ -94,6 +95,17 @@ Public Class TORTERIOTypeDescTests
         Assert.Equal("Gelb", Props("Color").GetValue(Desc))
         Assert.Equal("Farbe", Props("Color").DisplayName)
         Assert.Equal(GetType(String), Props("Color").PropertyType)
+
+        ' a converter or an editor given with a name already there goes to that property
+        Dim Conv As New TypeConverter
+        Dim Editor As New Object
+        Desc.AddProperty("Color", "Farbe", GetType(String), "colour name", "Rot", "Layer", Conv)
+        Desc.AddProperty("Color", "Farbe", GetType(String), "colour name", "Rot", "Layer", Editor)
+        Props = TypeDescriptor.GetProperties(Desc)
+        Assert.Same(Conv, Props("Color").Converter)
+        Assert.Same(Editor, Props("Color").GetEditor(GetType(Drawing.Design.UITypeEditor)))
+        Assert.Equal("B", Props("LayerID").Converter.ConvertToString(20))
+        Assert.Null(Props("LayerID").GetEditor(GetType(Drawing.Design.UITypeEditor)))
     End Sub
 
     <Fact>
