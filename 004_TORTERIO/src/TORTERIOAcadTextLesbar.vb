@@ -205,9 +205,8 @@ Public Class TORTERIOAcadTextLesbar
     Private Shared Function TextLesbarNET(ByRef AcadDocDB As Teigha.DatabaseServices.Database, ByRef TrAct As Teigha.DatabaseServices.Transaction, ByVal RotZeroDirectionRad As Double,
                                           ByRef RotTypeArr1 As ArrayList, ByRef RotTypeArr2 As ArrayList, ByRef RotTypeArr9 As ArrayList,
                                           Optional ByVal SymbolicaVersion As Boolean = False, Optional ByVal includeTextObjects As Boolean = False) As Boolean
-        ' Each handler call overwrites RetVal, so the result reflects the last handled entity,
-        ' or False if the loop itself threw. An earlier handler's False does not by itself
-        ' stop the commit.
+        ' Any handler's False, or the loop itself throwing, gives False, so the caller commits
+        ' either every rotation or none.
         Dim RetVal As Boolean = True
         Try
             ' Only top-level entities of model space are visited. Paper space and entities
@@ -236,16 +235,16 @@ Public Class TORTERIOAcadTextLesbar
                                     'cases selecting a special type rotation
                                     If RotTypeArr1.Contains(bloName) Then
                                         'rotation method 1:
-                                        RetVal = TextLesbarNET_Type1(TrAct, blRef, RotZeroDirectionRad)
+                                        RetVal = TextLesbarNET_Type1(TrAct, blRef, RotZeroDirectionRad) AndAlso RetVal
                                     ElseIf RotTypeArr2.Contains(bloName) Then
                                         'rotation method 2:
-                                        RetVal = TextLesbarNET_Type2(TrAct, blRef, RotZeroDirectionRad)
+                                        RetVal = TextLesbarNET_Type2(TrAct, blRef, RotZeroDirectionRad) AndAlso RetVal
                                     ElseIf RotTypeArr9.Contains(bloName) Then
                                         'rotation method 9:
                                         'skip, no change here
                                     Else
                                         'rotation method 0:
-                                        RetVal = TextLesbarNET_Type0(TrAct, blRef, RotZeroDirectionRad)
+                                        RetVal = TextLesbarNET_Type0(TrAct, blRef, RotZeroDirectionRad) AndAlso RetVal
                                     End If
                                 End If
                             End If
@@ -255,12 +254,12 @@ Public Class TORTERIOAcadTextLesbar
                         Case "TEXT"
                             If includeTextObjects Then
                                 Dim textObj As Teigha.DatabaseServices.DBText = TrAct.GetObject(objId, Teigha.DatabaseServices.OpenMode.ForRead)
-                                RetVal = TextLesbarNET_TEXT(TrAct, textObj, RotZeroDirectionRad)
+                                RetVal = TextLesbarNET_TEXT(TrAct, textObj, RotZeroDirectionRad) AndAlso RetVal
                             End If
                         Case "MTEXT"
                             If includeTextObjects Then
                                 Dim textObj As Teigha.DatabaseServices.MText = TrAct.GetObject(objId, Teigha.DatabaseServices.OpenMode.ForRead)
-                                RetVal = TextLesbarNET_TEXT(TrAct, textObj, RotZeroDirectionRad)
+                                RetVal = TextLesbarNET_TEXT(TrAct, textObj, RotZeroDirectionRad) AndAlso RetVal
                             End If
                     End Select
                 End If
@@ -496,11 +495,11 @@ Public Class TORTERIOAcadTextLesbar
                 Try
                     'Zeileninhalte der Configfile einlesen
                     RetVal = New Collection
-                    ' Decoded as ASCII, so a non-ASCII letter in a block name arrives as "?",
-                    ' which BlockItem then treats as a single-character wildcard.
-                    Dim CfgFileContent As String = My.Computer.FileSystem.ReadAllText(CfgFullFileName, System.Text.Encoding.ASCII)
-                    ' Lines are split on CR LF only.
-                    Dim CfgFileLines() As String = Split(CfgFileContent, vbCrLf)
+                    ' Decoded in the system's code page (or as its byte order mark says), so
+                    ' umlauts in block names stay letters.
+                    Dim CfgFileContent As String = My.Computer.FileSystem.ReadAllText(CfgFullFileName, System.Text.Encoding.Default)
+                    ' Lines are split on CR LF or LF.
+                    Dim CfgFileLines() As String = Split(CfgFileContent.Replace(vbCrLf, vbLf), vbLf)
                     For Each CfgLine As String In CfgFileLines
                         ' After trimming, empty lines and lines starting with ";" are skipped
                         ' without a message. Every other line becomes a rule.

@@ -91,8 +91,9 @@ Public Class TextLesbarTests
         Dim A1 As ObjectId = AddRef(Doc, "VALVE", New Point3d(100, 0, 0), Math.PI)
         Dim A2 As ObjectId = AddRef(Doc, "PUMP", New Point3d(200, 0, 0), Math.PI, "", 2)
         Dim A9 As ObjectId = AddRef(Doc, "SIGN", New Point3d(300, 0, 0), Math.PI)
+        Dim U9 As ObjectId = AddRef(Doc, "MÜHLE", New Point3d(400, 0, 0), Math.PI)
         Dim C0 As Point3d = Centre(A0)
-        TORTERIO.TORTERIOAcadTextLesbar.TextLesbar(Cfg("VALVE;1", "PUMP;2", "SIGN;9"), False, True)
+        TORTERIO.TORTERIOAcadTextLesbar.TextLesbar(Cfg("VALVE;1", "PUMP;2", "SIGN;9", "MÜHLE;9"), False, True)
         ' type 0: flipped about its own box centre
         Assert.Equal(0, Rot(A0), 6)
         AssertPoint(C0, Centre(A0))
@@ -103,8 +104,9 @@ Public Class TextLesbarTests
         Assert.Equal(0, CType(Obj(Obj(A2).OwnerId), BlockReference).Rotation, 6)
         Assert.Equal(0, Rot(A2), 6)
         AssertPoint(New Point3d(206, 2, 0), CType(Obj(A2), DBText).Position)
-        ' type 9: left as it is
+        ' type 9: left as it is, also for a name with an umlaut
         Assert.Equal(Math.PI, Rot(A9), 6)
+        Assert.Equal(Math.PI, Rot(U9), 6)
         AssertPoint(New Point3d(294, -2, 0), CType(Obj(A9), DBText).Position)
     End Sub
 
