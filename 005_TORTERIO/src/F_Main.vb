@@ -27,6 +27,8 @@ Partial Public Class F_Main
             TXT_LocalPort.Text = sLocalPort
             Dim sUrl As String = "net.tcp://" & sLocalIP & ":" & sLocalPort & "/" & sServiceName
 
+            ' A host started before, by the load or an earlier click, is closed first, so its port is free.
+            If pHost IsNot Nothing Then pHost.Close()
             pHost = New ServiceHost(GetType(Global.TORTERIO.TORTERIO.AdobeRemoteService.Interface.ZalmeVel))
 
             Dim tcpBind = New NetTcpBinding()
@@ -62,8 +64,9 @@ Partial Public Class F_Main
             pHost.Open()
 
         Catch ex As Exception
-            ' A failed lookup, setup or Open is only logged, and the window stays open.
+            ' A failed lookup, setup or Open is logged, the host aborted, and the window stays open.
             TXT_Comm.AppendText("ServiceHost open failed with exception: " + ex.Message & vbNewLine)
+            If pHost IsNot Nothing Then pHost.Abort()
         End Try
 
     End Sub

@@ -15,22 +15,33 @@ Public Class F_MainTests
         Frm.Close()
     End Sub
 
+    ''' <summary>the WSDL, fetched while the form's messages are handled</summary>
+    Private Shared Function Wsdl() As String
+        Dim Download As Threading.Tasks.Task(Of String) = New WebClient().DownloadStringTaskAsync(pWsdlUrl)
+        Dim Until As Date = Now.AddSeconds(20)
+        While Not Download.IsCompleted AndAlso Now < Until
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return Download.Result
+    End Function
+
     <Fact>
     Public Sub Start_OpensHost_AndServesWsdl()
         Dim Frm As New TORTERIO.F_Main
         Try
             Frm.Show()
-            Dim Download As Threading.Tasks.Task(Of String) = New WebClient().DownloadStringTaskAsync(pWsdlUrl)
-            Dim Until As Date = Now.AddSeconds(20)
-            While Not Download.IsCompleted AndAlso Now < Until
-                Application.DoEvents()
-                Threading.Thread.Sleep(20)
-            End While
+            Dim Result As String = Wsdl()
 
             Assert.Equal("ServiceHost opening" & vbNewLine & "ServiceHost opened" & vbNewLine, Frm.Controls("TXT_Comm").Text)
             Assert.Equal("127.0.0.1", Frm.Controls("TXT_LocalIP").Text)
             Assert.Equal("8000", Frm.Controls("TXT_LocalPort").Text)
-            Assert.Contains("iZalmeVel", Download.Result)
+            Assert.Contains("iZalmeVel", Result)
+
+            ' Start pressed while the host runs: that host is closed and a new one opened
+            CType(Frm.Controls("CMD_StartService"), Button).PerformClick()
+            Assert.Contains("iZalmeVel", Wsdl())
+            Assert.EndsWith("ServiceHost closed" & vbNewLine & "ServiceHost opening" & vbNewLine & "ServiceHost opened" & vbNewLine, Frm.Controls("TXT_Comm").Text)
         Finally
             CloseForm(Frm)
         End Try
