@@ -414,8 +414,6 @@ Partial Public Class DorsaTra
                         'Get acad-entities
                         Dim entOrig As Teigha.DatabaseServices.DBObject = _
                             getObjectByHandle(TrCurrent, dbCurr, HStr, OpenMode.ForRead)
-                        Dim OrigHandStr As String = ""
-                        Dim OrigFNSt As String = ""
                         ' Despite its name, entOrig is the entity with this handle in the current
                         ' drawing; its mark decides whether the pair is compared.
                         Dim RBuff As Teigha.DatabaseServices.ResultBuffer = readEntityMark(entOrig)
@@ -503,7 +501,6 @@ Partial Public Class DorsaTra
 
                 End If
 
-                Dim test As Boolean = True
                 LoopCount += 1
                 ' Progress is printed every LoopOutput items. vbCr returns to the line start, so
                 ' each count overwrites the previous one.
@@ -512,7 +509,6 @@ Partial Public Class DorsaTra
 
             Next
 
-            Dim test1 As Boolean = True
 
             AcSendMessage(vbCr & LoopCount.ToString, False, False, True)
 
@@ -549,7 +545,6 @@ Partial Public Class DorsaTra
         Dim LoopCount As Integer
         Try
             LoopCount = 0
-            Dim dbOrig As Teigha.DatabaseServices.Database = ModSpOrig.Database
             Dim dbCurr As Teigha.DatabaseServices.Database = ModSpCurrent.Database
             Dim TrOrig As Teigha.DatabaseServices.Transaction = ModSpOrig.Database.TransactionManager.TopTransaction
             Dim TrCurrent As Teigha.DatabaseServices.Transaction = ModSpCurrent.Database.TransactionManager.TopTransaction
@@ -578,8 +573,6 @@ Partial Public Class DorsaTra
                         'Get acad-entities
                         Dim entOrig As Teigha.DatabaseServices.DBObject = _
                             getObjectByHandle(TrCurrent, dbCurr, HStr, OpenMode.ForRead)
-                        Dim OrigHandStr As String = ""
-                        Dim OrigFNSt As String = ""
                         Dim RBuff As Teigha.DatabaseServices.ResultBuffer = readEntityMark(entOrig)
 
                         If Not RBuff Is Nothing Then
@@ -618,14 +611,12 @@ Partial Public Class DorsaTra
 
                 End If
 
-                Dim test2 As Boolean = True
                 LoopCount += 1
                 If LoopCount Mod LoopOutput = 0 Then _
                     AcSendMessage(vbCr & LoopCount.ToString, False, False, True)
 
             Next
 
-            Dim test1 As Boolean = True
 
             AcSendMessage(vbCr & LoopCount.ToString, False, False, True)
 
@@ -799,7 +790,6 @@ Partial Public Class DorsaTra
                         Exit While
                     End If
 
-                    Dim TT As Boolean = True
 
                     EntCount += 1
 
@@ -807,7 +797,6 @@ Partial Public Class DorsaTra
                         AcSendMessage(vbCr & EntCount.ToString, False, False, True)
 
                 End While
-                Dim TTE As Boolean = True
                 AcSendMessage(vbCr & EntCount.ToString, False, False, True)
 
                 ' Commit happens only after every entity was marked, so a drawing is marked
