@@ -428,7 +428,7 @@ Partial Public Class DorsaTra
                             ' file name to equal OrigFileName.
                             If getMarkDetail1(RBuff, HStr, Handle) Then
 
-                                If Hex(elementId.Handle.Value.ToString).ToUpper = HStr.ToUpper _
+                                If Hex(elementId.Handle.Value).ToUpper = HStr.ToUpper _
                                     AndAlso Handle.ToUpper = OrigFileName.ToUpper Then
 
                                     'ok, do compare stuff...
@@ -439,7 +439,7 @@ Partial Public Class DorsaTra
                                                            False)
                                     Dim entCurrComp As TORTERIODwgCompEnt = _
                                         New TORTERIODwgCompEnt(TrCurrent, _
-                                                           getObjectIDByHandle(dbCurr, Hex(elementId.Handle.Value.ToString)), _
+                                                           getObjectIDByHandle(dbCurr, Hex(elementId.Handle.Value)), _
                                                            False)
 
                                     'Now compare...
@@ -486,7 +486,7 @@ Partial Public Class DorsaTra
                                         ' IDs and diff strings are added in lockstep. ID i matches
                                         ' string i (Collection index i), which copyEntsToDiffDB
                                         ' relies on when attaching descriptions.
-                                        RetObjIDs.Add(getObjectIDByHandle(dbCurr, Hex(elementId.Handle.Value.ToString)))
+                                        RetObjIDs.Add(getObjectIDByHandle(dbCurr, Hex(elementId.Handle.Value)))
                                         RetStrings.Add(DiffStr)
 
                                     End If
@@ -581,7 +581,7 @@ Partial Public Class DorsaTra
 
                             If getMarkDetail1(RBuff, HStr, Handle) Then
 
-                                If Hex(elementId.Handle.Value.ToString).ToUpper = HStr.ToUpper _
+                                If Hex(elementId.Handle.Value).ToUpper = HStr.ToUpper _
                                     AndAlso Handle.ToUpper = OrigFileName.ToUpper Then
 
 
@@ -661,7 +661,7 @@ Partial Public Class DorsaTra
                     ' True only when the mark's handle equals the entity's own handle (compared in
                     ' upper case) and the stored file name equals SourceDwgName. No mark, a short
                     ' mark, another handle or another file name all give False, i.e. "new".
-                    RetVal = Hex(ObjID.Handle.Value.ToString).ToUpper = Handle.ToUpper _
+                    RetVal = Hex(ObjID.Handle.Value).ToUpper = Handle.ToUpper _
                         AndAlso OrigFileName.ToUpper = SourceDwgName.ToUpper
                 End If
 
@@ -963,7 +963,7 @@ Partial Public Class DorsaTra
         ' setEntityMark.
         Dim retVal(5) As String
 
-        retVal(0) = EEDSyntaxVersion.ToString
+        retVal(0) = EEDSyntaxVersion
         retVal(1) = EEDFieldNameSep
         ' Element 2 ends up at buffer index 5, which is where getMarkDetail1 looks for the file
         ' name. Its "00" plus separator prefix must stay exactly 5 characters.
