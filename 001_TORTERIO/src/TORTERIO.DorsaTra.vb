@@ -793,7 +793,7 @@ Partial Public Class DorsaTra
 
                     EntCount += 1
 
-                    If EntCount Mod 1000 = 0 Then _
+                    If EntCount Mod LoopOutput = 0 Then _
                         AcSendMessage(vbCr & EntCount.ToString, False, False, True)
 
                 End While
