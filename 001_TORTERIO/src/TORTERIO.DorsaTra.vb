@@ -412,24 +412,24 @@ Partial Public Class DorsaTra
                     If ValIDStrColl.Contains(HStr) Then
 
                         'Get acad-entities
-                        Dim entOrig As Teigha.DatabaseServices.DBObject = _
+                        Dim entCurr As Teigha.DatabaseServices.DBObject = _
                             getObjectByHandle(TrCurrent, dbCurr, HStr, OpenMode.ForRead)
-                        ' Despite its name, entOrig is the entity with this handle in the current
-                        ' drawing; its mark decides whether the pair is compared.
-                        Dim RBuff As Teigha.DatabaseServices.ResultBuffer = readEntityMark(entOrig)
+                        ' entCurr is the entity with this handle in the current drawing; its mark
+                        ' decides whether the pair is compared.
+                        Dim RBuff As Teigha.DatabaseServices.ResultBuffer = readEntityMark(entCurr)
 
                         If Not RBuff Is Nothing Then
-                            Dim Handle As String = ""
+                            Dim MarkFileName As String = ""
 
 
                             ' getMarkDetail1 overwrites HStr with the handle stored in the mark
-                            ' and puts the stored file name into Handle. So the test below
+                            ' and puts the stored file name into MarkFileName. So the test below
                             ' requires the mark's handle to equal this entity's handle and its
                             ' file name to equal OrigFileName.
-                            If getMarkDetail1(RBuff, HStr, Handle) Then
+                            If getMarkDetail1(RBuff, HStr, MarkFileName) Then
 
                                 If Hex(elementId.Handle.Value).ToUpper = HStr.ToUpper _
-                                    AndAlso Handle.ToUpper = OrigFileName.ToUpper Then
+                                    AndAlso MarkFileName.ToUpper = OrigFileName.ToUpper Then
 
                                     'ok, do compare stuff...
 
@@ -571,18 +571,18 @@ Partial Public Class DorsaTra
                         DoesExists = True
 
                         'Get acad-entities
-                        Dim entOrig As Teigha.DatabaseServices.DBObject = _
+                        Dim entCurr As Teigha.DatabaseServices.DBObject = _
                             getObjectByHandle(TrCurrent, dbCurr, HStr, OpenMode.ForRead)
-                        Dim RBuff As Teigha.DatabaseServices.ResultBuffer = readEntityMark(entOrig)
+                        Dim RBuff As Teigha.DatabaseServices.ResultBuffer = readEntityMark(entCurr)
 
                         If Not RBuff Is Nothing Then
-                            Dim Handle As String = ""
+                            Dim MarkFileName As String = ""
 
 
-                            If getMarkDetail1(RBuff, HStr, Handle) Then
+                            If getMarkDetail1(RBuff, HStr, MarkFileName) Then
 
                                 If Hex(elementId.Handle.Value).ToUpper = HStr.ToUpper _
-                                    AndAlso Handle.ToUpper = OrigFileName.ToUpper Then
+                                    AndAlso MarkFileName.ToUpper = OrigFileName.ToUpper Then
 
 
                                     CouldBeNew = True
