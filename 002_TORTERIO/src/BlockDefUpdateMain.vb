@@ -41,7 +41,7 @@ Public Class BlockDefUpdateMain
           InsertedBlockDefs = insertNewBlockDefs(AcadDoc, BlockPositions)
 
           If InsertedBlockDefs IsNot Nothing AndAlso InsertedBlockDefs.Count > 0 Then
-            Dim AllRefsUpdated As Boolean = False
+            Dim RefsUpdateFailed As Boolean = False
             For Each currInsertedPos As String In InsertedBlockDefs
               ' The name is derived the same way as the keys in getBlockPositions, e.g.
               ' "Valve.dwg" gives "VALVE", so both lookups match.
@@ -50,10 +50,9 @@ Public Class BlockDefUpdateMain
               Dim RefsUpdated As Boolean
               RefsUpdated = updateBlockRefAttributes(AcadDoc, TrAct, currInsertedBlName)
 
-              ' The flag name reads inverted: it becomes True as soon as one block's reference
-              ' update fails.
+              ' Becomes True as soon as one block's reference update fails.
               If Not RefsUpdated Then
-                AllRefsUpdated = True
+                RefsUpdateFailed = True
               End If
             Next
 
@@ -65,7 +64,7 @@ Public Class BlockDefUpdateMain
             ' True only if every redefined block had its definition found and its references
             ' processed without an exception. References moved to the warning layer do not make
             ' this False.
-            ReturnOK = Not AllRefsUpdated
+            ReturnOK = Not RefsUpdateFailed
           Else
             'Nothing to do.
           End If
