@@ -52,9 +52,7 @@ Public Class BlockDefUpdateLoad
 
 
             For Each currDwgName As String In AcadDoc_UpcateList
-              Dim DoUpdateOK As Boolean
-              DoUpdateOK = BlockDefUpdateMain.doUpdate(currDwgName)
-              If Not DoUpdateOK Then
+              If Not BlockDefUpdateMain.doUpdate(currDwgName) Then
                 TORTERIOTools.TORTERIOMessaging.MessageAdd("Error occured in Drawing '" & currDwgName & "'", "TORTERIO.BlockDefUpdate.BlockDefUpdateCommands.BlockDefUpdate")
               End If
             Next

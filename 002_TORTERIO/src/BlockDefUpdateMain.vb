@@ -47,11 +47,8 @@ Public Class BlockDefUpdateMain
               ' "Valve.dwg" gives "VALVE", so both lookups match.
               Dim currInsertedBlName = My.Computer.FileSystem.GetFileInfo(currInsertedPos).Name.ToUpper.Replace(".DWG", "")
 
-              Dim RefsUpdated As Boolean
-              RefsUpdated = updateBlockRefAttributes(AcadDoc, TrAct, currInsertedBlName)
-
               ' Becomes True as soon as one block's reference update fails.
-              If Not RefsUpdated Then
+              If Not updateBlockRefAttributes(AcadDoc, TrAct, currInsertedBlName) Then
                 RefsUpdateFailed = True
               End If
             Next
@@ -113,12 +110,8 @@ Public Class BlockDefUpdateMain
         If SearchRecursive Then
           SearchOption = FileIO.SearchOption.SearchAllSubDirectories
         End If
-        Dim currFiles As System.Collections.ObjectModel.ReadOnlyCollection(Of String)
-        currFiles = My.Computer.FileSystem.GetFiles(BaseDir, SearchOption, "*.DWG")
-
-        For Each currFile As String In currFiles
-          Dim blFileInfo As IO.FileInfo = My.Computer.FileSystem.GetFileInfo(currFile)
-          Dim blName As String = blFileInfo.Name.ToUpper.Replace(".DWG", "")
+        For Each currFile As String In My.Computer.FileSystem.GetFiles(BaseDir, SearchOption, "*.DWG")
+          Dim blName As String = My.Computer.FileSystem.GetFileInfo(currFile).Name.ToUpper.Replace(".DWG", "")
           ' When several subfolders hold a file with the same name, the first one found wins and
           ' later ones are skipped.
           If Not pBlockPositions.Contains(blName) Then
@@ -220,9 +213,7 @@ Public Class BlockDefUpdateMain
 
                   'Loop thru Attref's and copy AttDef information
                   For Each BlDef_AttRef As AttributeDefinition In BlDef_AttDefs
-                    Dim copyAttOK As Boolean = copyAttInfo(TrAct, BlRef, BlDef_AttRef, BlRef_AttRefs)
-
-                    If Not copyAttOK Then
+                    If Not copyAttInfo(TrAct, BlRef, BlDef_AttRef, BlRef_AttRefs) Then
                       AttUpdateOK = False
                     End If
                   Next
