@@ -39,19 +39,19 @@ Public Class BlockDefUpdateLoad
 
           If FMain.DataIsOK Then
             'Compile list of drawings to be updated (1 in default case, all open drawings in case 'ALLDRG' is requested by user)
-            Dim AcadDoc_UpcateList As New Collection
+            Dim AcadDoc_UpdateList As New Collection
             If My.Settings.AppForm_UpdateAllDrawings Then
               For Each AcadDoc As Autodesk.AutoCAD.ApplicationServices.Document In TORTERIOAcadConn.TORTERIOAcConn.AcadDocCOLL
                 ' Keyed by file name. Each drawing is found again by that name in doUpdate, so
                 ' of several drawings with one name only the first is taken.
-                If Not AcadDoc_UpcateList.Contains(AcadDoc.Database.Filename) Then AcadDoc_UpcateList.Add(AcadDoc.Database.Filename, AcadDoc.Database.Filename)
+                If Not AcadDoc_UpdateList.Contains(AcadDoc.Database.Filename) Then AcadDoc_UpdateList.Add(AcadDoc.Database.Filename, AcadDoc.Database.Filename)
               Next
             Else
-              AcadDoc_UpcateList.Add(TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current.Database.Filename, TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current.Database.Filename)
+              AcadDoc_UpdateList.Add(TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current.Database.Filename, TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current.Database.Filename)
             End If
 
 
-            For Each currDwgName As String In AcadDoc_UpcateList
+            For Each currDwgName As String In AcadDoc_UpdateList
               If Not BlockDefUpdateMain.doUpdate(currDwgName) Then
                 TORTERIOTools.TORTERIOMessaging.MessageAdd("Error occured in Drawing '" & currDwgName & "'", "TORTERIO.BlockDefUpdate.BlockDefUpdateCommands.BlockDefUpdate")
               End If
