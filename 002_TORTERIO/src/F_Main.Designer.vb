@@ -25,7 +25,7 @@ Partial Class F_Main
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(F_Main))
         Me.TXT_BlockBaseDir = New System.Windows.Forms.TextBox()
         Me.Label1 = New System.Windows.Forms.Label()
-        Me.CMD_AcScript_FileOpen = New System.Windows.Forms.Button()
+        Me.CMD_BlockBaseDir_Select = New System.Windows.Forms.Button()
         Me.CHK_SearchDir_IncludeSubDirs = New System.Windows.Forms.CheckBox()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.Panel1 = New System.Windows.Forms.Panel()
@@ -76,20 +76,20 @@ Partial Class F_Main
         Me.Label1.TabIndex = 1
         Me.Label1.Text = "Block Directory:"
         '
-        'CMD_AcScript_FileOpen
+        'CMD_BlockBaseDir_Select
         '
-        Me.CMD_AcScript_FileOpen.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.CMD_AcScript_FileOpen.FlatAppearance.BorderColor = System.Drawing.Color.Gray
-        Me.CMD_AcScript_FileOpen.FlatAppearance.MouseOverBackColor = System.Drawing.Color.SkyBlue
-        Me.CMD_AcScript_FileOpen.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.CMD_AcScript_FileOpen.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.CMD_AcScript_FileOpen.Image = CType(resources.GetObject("CMD_AcScript_FileOpen.Image"), System.Drawing.Image)
-        Me.CMD_AcScript_FileOpen.Location = New System.Drawing.Point(439, 1)
-        Me.CMD_AcScript_FileOpen.Margin = New System.Windows.Forms.Padding(1)
-        Me.CMD_AcScript_FileOpen.Name = "CMD_AcScript_FileOpen"
-        Me.CMD_AcScript_FileOpen.Size = New System.Drawing.Size(24, 20)
-        Me.CMD_AcScript_FileOpen.TabIndex = 26
-        Me.CMD_AcScript_FileOpen.UseVisualStyleBackColor = True
+        Me.CMD_BlockBaseDir_Select.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.CMD_BlockBaseDir_Select.FlatAppearance.BorderColor = System.Drawing.Color.Gray
+        Me.CMD_BlockBaseDir_Select.FlatAppearance.MouseOverBackColor = System.Drawing.Color.SkyBlue
+        Me.CMD_BlockBaseDir_Select.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.CMD_BlockBaseDir_Select.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CMD_BlockBaseDir_Select.Image = CType(resources.GetObject("CMD_BlockBaseDir_Select.Image"), System.Drawing.Image)
+        Me.CMD_BlockBaseDir_Select.Location = New System.Drawing.Point(439, 1)
+        Me.CMD_BlockBaseDir_Select.Margin = New System.Windows.Forms.Padding(1)
+        Me.CMD_BlockBaseDir_Select.Name = "CMD_BlockBaseDir_Select"
+        Me.CMD_BlockBaseDir_Select.Size = New System.Drawing.Size(24, 20)
+        Me.CMD_BlockBaseDir_Select.TabIndex = 26
+        Me.CMD_BlockBaseDir_Select.UseVisualStyleBackColor = True
         '
         'CHK_SearchDir_IncludeSubDirs
         '
@@ -116,7 +116,7 @@ Partial Class F_Main
         Me.Panel1.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
         Me.Panel1.Controls.Add(Me.CHK_SearchDir_IncludeSubDirs)
         Me.Panel1.Controls.Add(Me.Label2)
-        Me.Panel1.Controls.Add(Me.CMD_AcScript_FileOpen)
+        Me.Panel1.Controls.Add(Me.CMD_BlockBaseDir_Select)
         Me.Panel1.Controls.Add(Me.TXT_BlockBaseDir)
         Me.Panel1.Controls.Add(Me.Label1)
         Me.Panel1.Dock = System.Windows.Forms.DockStyle.Top
@@ -400,7 +400,7 @@ Partial Class F_Main
     End Sub
     Friend WithEvents TXT_BlockBaseDir As System.Windows.Forms.TextBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents CMD_AcScript_FileOpen As System.Windows.Forms.Button
+    Friend WithEvents CMD_BlockBaseDir_Select As System.Windows.Forms.Button
     Friend WithEvents CHK_SearchDir_IncludeSubDirs As System.Windows.Forms.CheckBox
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents Panel1 As System.Windows.Forms.Panel

@@ -41,7 +41,7 @@ Public Class F_Main
         End Get
     End Property
 
-    Private Sub CMD_AcScript_FileOpen_Click(sender As Object, e As EventArgs) Handles CMD_AcScript_FileOpen.Click
+    Private Sub CMD_BlockBaseDir_Select_Click(sender As Object, e As EventArgs) Handles CMD_BlockBaseDir_Select.Click
         Dim MyFileDialog As FolderBrowserDialog = Nothing
 
         Try
