@@ -212,8 +212,8 @@ Public Class BlockDefUpdateMain
                   Dim BlRef_AttRefs As Collection = getAttRefs(TrAct, BlRef, OpenMode.ForRead)
 
                   'Loop thru Attref's and copy AttDef information
-                  For Each BlDef_AttRef As AttributeDefinition In BlDef_AttDefs
-                    If Not copyAttInfo(TrAct, BlRef, BlDef_AttRef, BlRef_AttRefs) Then
+                  For Each BlDef_AttDef As AttributeDefinition In BlDef_AttDefs
+                    If Not copyAttInfo(TrAct, BlRef, BlDef_AttDef, BlRef_AttRefs) Then
                       AttUpdateOK = False
                     End If
                   Next
