@@ -42,22 +42,22 @@ Partial Public Class F_Main
             pHost.AddServiceEndpoint(GetType(Global.TORTERIO.TORTERIO.AdobeRemoteService.Interface.iZalmeVel),
                                      tcpBind,
                                      sUrl)
-            Dim mesteb_behaviour As ServiceMetadataBehavior = pHost.Description.Behaviors.Find(Of ServiceMetadataBehavior)()
+            Dim metaBehaviour As ServiceMetadataBehavior = pHost.Description.Behaviors.Find(Of ServiceMetadataBehavior)()
             ' Metadata is added only when no behaviour exists yet, and only then is pUrlMeta set.
-            If mesteb_behaviour Is Nothing Then
-                mesteb_behaviour = New ServiceMetadataBehavior()
+            If metaBehaviour Is Nothing Then
+                metaBehaviour = New ServiceMetadataBehavior()
 
                 ' Metadata is served over HTTP on the TCP port plus one, e.g. port "8000" gives
                 ' 8001.
                 Dim httpGetUrl As New Uri("http://" & sLocalIP & ":" & (Val(sLocalPort) + 1).ToString() & "/" & sServiceName)
 
-                mesteb_behaviour.HttpGetUrl = httpGetUrl
-                mesteb_behaviour.HttpGetEnabled = True
-                mesteb_behaviour.ToString()
+                metaBehaviour.HttpGetUrl = httpGetUrl
+                metaBehaviour.HttpGetEnabled = True
+                metaBehaviour.ToString()
 
-                pHost.Description.Behaviors.Add(mesteb_behaviour)
+                pHost.Description.Behaviors.Add(metaBehaviour)
 
-                pUrlMeta = mesteb_behaviour.HttpGetUrl.ToString()
+                pUrlMeta = metaBehaviour.HttpGetUrl.ToString()
 
             End If
 
