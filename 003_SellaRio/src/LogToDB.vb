@@ -51,7 +51,7 @@ Module LogToDB
     Public FileExtensionsToRead As String() = New String() {".log", ".dlog"}
 
     Public Sub OptimizedLogAll(ByRef tLogFilePath As String)
-        Dim myarr As String()
+        Dim LogLines As String()
         Dim tIndex As Integer
         Dim FileID As Integer
         Dim AsOf As DateTime
@@ -70,7 +70,7 @@ Module LogToDB
         InterestingActions.Add("Warning:")
 
         'Using the DataTable in memory is probably faster than doing it in the DB.
-        Dim spookedDT As New DataTable
+        Dim LogRowsDT As New DataTable
         ' The column names match the SQL parameter names sent for each row.
         Dim LogDateColumn As New DataColumn
         Dim ActionColumn As New DataColumn
@@ -85,37 +85,37 @@ Module LogToDB
         Dim UnnecessaryColumn As New DataColumn
         LogDateColumn.ColumnName = "LogDate"
         LogDateColumn.DataType = GetType(DateTime)
-        spookedDT.Columns.Add(LogDateColumn)
+        LogRowsDT.Columns.Add(LogDateColumn)
         ActionColumn.ColumnName = "Action"
         ActionColumn.DataType = GetType(String)
-        spookedDT.Columns.Add(ActionColumn)
+        LogRowsDT.Columns.Add(ActionColumn)
         AppIDColumn.ColumnName = "AppID"
         AppIDColumn.DataType = GetType(String)
-        spookedDT.Columns.Add(AppIDColumn)
+        LogRowsDT.Columns.Add(AppIDColumn)
         UsernameColumn.ColumnName = "Username"
         UsernameColumn.DataType = GetType(String)
-        spookedDT.Columns.Add(UsernameColumn)
+        LogRowsDT.Columns.Add(UsernameColumn)
         ComputernameColumn.ColumnName = "Computername"
         ComputernameColumn.DataType = GetType(String)
-        spookedDT.Columns.Add(ComputernameColumn)
+        LogRowsDT.Columns.Add(ComputernameColumn)
         AdditInfoColumn.ColumnName = "AdditInfo"
         AdditInfoColumn.DataType = GetType(String)
-        spookedDT.Columns.Add(AdditInfoColumn)
+        LogRowsDT.Columns.Add(AdditInfoColumn)
         FileIDColumn.ColumnName = "FileID"
         FileIDColumn.DataType = GetType(Integer)
-        spookedDT.Columns.Add(FileIDColumn)
+        LogRowsDT.Columns.Add(FileIDColumn)
         INOUTColumn.ColumnName = "INOUT"
         INOUTColumn.DataType = GetType(Integer)
-        spookedDT.Columns.Add(INOUTColumn)
+        LogRowsDT.Columns.Add(INOUTColumn)
         LicensesInUseColumn.ColumnName = "LicensesInUse"
         LicensesInUseColumn.DataType = GetType(Integer)
-        spookedDT.Columns.Add(LicensesInUseColumn)
+        LogRowsDT.Columns.Add(LicensesInUseColumn)
         SourceColumn.ColumnName = "Source"
         SourceColumn.DataType = GetType(String)
-        spookedDT.Columns.Add(SourceColumn)
+        LogRowsDT.Columns.Add(SourceColumn)
         UnnecessaryColumn.ColumnName = "Unnecessary"
         UnnecessaryColumn.DataType = GetType(Boolean)
-        spookedDT.Columns.Add(UnnecessaryColumn)
+        LogRowsDT.Columns.Add(UnnecessaryColumn)
         ' This text matches neither vendor, so SetElementIndexes changes nothing for it and rows
         ' take it as their Source.
         Dim currCAD As String = "If you can read this, I ****ed up"
@@ -147,7 +147,7 @@ Module LogToDB
         ' One transaction covers every file. It is committed only if no send failed.
         BeginTransaction()
         For Each tAFile As String In FilesInfo
-            spookedDT.Clear()
+            LogRowsDT.Clear()
             LogHandler.LogInfo(GetType(LogToDB), "Checking if " & Path.GetFileName(tAFile) & " needs to be read")
             Dim tFileInfo As FileInfo = New FileInfo(tAFile)
             ' This is the last write time, and it is also what gets stored as LastWrite.
@@ -195,7 +195,7 @@ Module LogToDB
                         ReadInLines.Add(sr.ReadLine)
                     End While
                 End Using
-                myarr = ReadInLines.ToArray
+                LogLines = ReadInLines.ToArray
                 Dim ParameterList As New List(Of SqlParameter)
                 ParameterList.Add(New Data.SqlClient.SqlParameter(String.Format("@{0}", "FileNameFullPath"), tAFile))
                 ParameterList.Add(New Data.SqlClient.SqlParameter(String.Format("@{0}", "LastWrite"), tFileLastAccess))
@@ -233,17 +233,17 @@ Module LogToDB
 
                 ' The vendor is decided by the first line only. If that line has neither marker,
                 ' or the file is empty, currCAD keeps the value from the previous file.
-                If myarr.FirstOrDefault?.Contains(WHAT_A_LOGFILE_HAS_TO_CONTAIN_TO_BE_CONSIDERED_AUTOCAD) Then
+                If LogLines.FirstOrDefault?.Contains(WHAT_A_LOGFILE_HAS_TO_CONTAIN_TO_BE_CONSIDERED_AUTOCAD) Then
                     currCAD = "Autodesk"
-                ElseIf myarr.FirstOrDefault?.Contains(WHAT_A_LOGFILE_HAS_TO_CONTAIN_TO_BE_CONSIDERED_BRICSCAD) Then
+                ElseIf LogLines.FirstOrDefault?.Contains(WHAT_A_LOGFILE_HAS_TO_CONTAIN_TO_BE_CONSIDERED_BRICSCAD) Then
                     currCAD = "Bricsys"
                 End If
                 ' This must run before any line of the file is split, because ElemIdx still holds
                 ' the previous vendor's positions.
                 SetElementIndexes(currCAD)
-                For tIndex = 0 To myarr.Length - 1
+                For tIndex = 0 To LogLines.Length - 1
                     Dim LineDT As DateTime = Nothing
-                    Dim line As String = myarr(tIndex).Trim
+                    Dim line As String = LogLines(tIndex).Trim
                     ' The line is split on single spaces, so runs of spaces give empty tokens, and
                     ' those empty tokens count as positions in ElemIdx.
                     Dim items As String() = line.Split(" ")
@@ -294,7 +294,7 @@ Module LogToDB
                             YYYY_MM_DD.Clear()
                             YYYY_MM_DD.Append(String.Format("{0}-{1}-{2}", LineDT.Year, LineDT.Month, LineDT.Day))
                         End If
-                        If InterestingActions.Any(Function(iStuff) iStuff = items.GetValue(ElemIdx.ACTION)) Then 'Only check for what is relevant
+                        If InterestingActions.Any(Function(iAction) iAction = items.GetValue(ElemIdx.ACTION)) Then 'Only check for what is relevant
                             Dim tWouldBeTransaction As Boolean = True
                             ' Lines earlier than UsedDateTime are skipped. Lines in that same
                             ' second go on to be compared with the stored rows.
@@ -475,7 +475,7 @@ Module LogToDB
                                             LicensesiInUse = tLicensesNow
                                     End Select
 
-                                    Dim tCurrentRow As DataRow = spookedDT.NewRow
+                                    Dim tCurrentRow As DataRow = LogRowsDT.NewRow
                                     tCurrentRow.Item("LogDate") = LineDT
                                     tCurrentRow.Item("Action") = tAction
                                     tCurrentRow.Item("AppID") = tAppID
@@ -487,7 +487,7 @@ Module LogToDB
                                     tCurrentRow.Item("LicensesInUse") = LicensesiInUse
                                     tCurrentRow.Item("Source") = currCAD
                                     tCurrentRow.Item("Unnecessary") = Unneccessary
-                                    spookedDT.Rows.Add(tCurrentRow)
+                                    LogRowsDT.Rows.Add(tCurrentRow)
                                 End If
                             End If
                         ElseIf CStr(items.GetValue(ElemIdx.TIMESTAMP_TEXT)).Contains("TIMESTAMP") AndAlso currCAD = "Autodesk" Then
@@ -526,47 +526,46 @@ Module LogToDB
             End If
 
             ' TimingChecker and the passes below all assume ascending LogDate.
-            Dim dataView As DataView = New DataView(spookedDT)
+            Dim dataView As DataView = New DataView(LogRowsDT)
             dataView.Sort = String.Format("{0} ASC", "LogDate")
-            spookedDT = dataView.ToTable
+            LogRowsDT = dataView.ToTable
             ' Bricsys times have minute resolution, so rows sharing a time are spread over seconds
             ' before the cancel-out and dummy logic runs.
             If currCAD = "Bricsys" Then
-                TimingChecker(spookedDT)
+                TimingChecker(LogRowsDT)
             End If
             Dim FoundLast As Boolean = False
 
             Dim LastAppID As DateTime = Nothing
             Dim FVladItems As New Dictionary(Of String, Integer)
 
-            'The variable and table names arent really telling, the pattern is "Predecessor_"
-            Dim OurPredecessorsDatabaseTableItemsAsDataTableWithTheSameColumnLayoutAsOurThings As DataTable = spookedDT.Clone
-            OurPredecessorsDatabaseTableItemsAsDataTableWithTheSameColumnLayoutAsOurThings.DefaultView.Sort = "LogDate ASC"
+            Dim TargetDT As DataTable = LogRowsDT.Clone
+            TargetDT.DefaultView.Sort = "LogDate ASC"
             ' These stored rows are copied in as seeds ahead of the file's rows for each app id
             ' seen in this run, so the first new row of an app can find a predecessor. The seeds
             ' are removed again before sending.
             Dim HighestLicTable As DataTable = GetLastLicenseRows()
 
-            Dim ThingsOurFirstLogWouldLikeToSpookAround As DataTable = HighestLicTable.Clone
-            For Each FuThing As DataRow In HighestLicTable.Rows
+            Dim SeedRowsDT As DataTable = HighestLicTable.Clone
+            For Each StoredRow As DataRow In HighestLicTable.Rows
                 For Each tKEY As String In LicenseCounter.Keys
-                    If FuThing("AppID") = tKEY Then
-                        Dim allOurStufethingness As DataRow = ThingsOurFirstLogWouldLikeToSpookAround.Rows.Add()
+                    If StoredRow("AppID") = tKEY Then
+                        Dim SeedRow As DataRow = SeedRowsDT.Rows.Add()
                         ' ItemArray copies by position, so the stored rows must have the same
-                        ' column order as spookedDT.
-                        allOurStufethingness.ItemArray = FuThing.ItemArray
+                        ' column order as LogRowsDT.
+                        SeedRow.ItemArray = StoredRow.ItemArray
                         Exit For
                     End If
                 Next
             Next
-            For Each FasdasdThingness As DataRow In ThingsOurFirstLogWouldLikeToSpookAround.Rows
-                Dim newThing As DataRow = OurPredecessorsDatabaseTableItemsAsDataTableWithTheSameColumnLayoutAsOurThings.Rows.Add()
-                newThing.ItemArray = FasdasdThingness.ItemArray
+            For Each SeedRow As DataRow In SeedRowsDT.Rows
+                Dim TargetRow As DataRow = TargetDT.Rows.Add()
+                TargetRow.ItemArray = SeedRow.ItemArray
             Next
             Dim lastSecond As Boolean = False
-            Dim LastLaAppIDAsDatetimefBbbbbbbThisIsAImageOrWhatever As DateTime = Nothing
+            Dim NoEarlierDate As DateTime = Nothing
             Dim CancelOut As New Dictionary(Of String, DataRow)
-            For Each row As DataRow In spookedDT.Rows
+            For Each row As DataRow In LogRowsDT.Rows
                 lastSecond = False
                 Unneccessary = False
                 ' A DENIED or UNSUPPORTED row is marked Unnecessary when an OUT of the same app id
@@ -576,12 +575,12 @@ Module LogToDB
                 End If
                 Dim rowLogDate As DateTime = row("LogDate")
                 If lastSecond Then
-                    Dim tIndexNow As Object = spookedDT.Rows.IndexOf(row)
+                    Dim tIndexNow As Object = LogRowsDT.Rows.IndexOf(row)
                     Dim tAppIDUseful As String = row.Item("AppID")
-                    ' spookedDT is sorted by LogDate, so the forward scan can stop at the first
+                    ' LogRowsDT is sorted by LogDate, so the forward scan can stop at the first
                     ' row more than one second later.
-                    For iii As Object = tIndexNow To spookedDT.Rows.Count - 1
-                        Dim tRowOther As DataRow = spookedDT.Rows(iii)
+                    For iForward As Object = tIndexNow To LogRowsDT.Rows.Count - 1
+                        Dim tRowOther As DataRow = LogRowsDT.Rows(iForward)
                         If CDate(tRowOther.Item("LogDate")) > rowLogDate.AddSeconds(1) Then 'This should get done anyway because it will break if the time is over. but could return true
                             Exit For
                         End If
@@ -592,8 +591,8 @@ Module LogToDB
                             End If
                         End If
                     Next
-                    For iiii As Object = tIndexNow To 0 Step -1 'Same thing I did earlier, but backwards and one second earlier.
-                        Dim tRowOther As DataRow = spookedDT.Rows(iiii)
+                    For iBackward As Object = tIndexNow To 0 Step -1 'Same thing I did earlier, but backwards and one second earlier.
+                        Dim tRowOther As DataRow = LogRowsDT.Rows(iBackward)
                         If CDate(tRowOther.Item("LogDate")) < rowLogDate.AddSeconds(-1) Then 'This should get done anyway because it will break if the time is over. but could return true
                             Exit For
                         End If
@@ -619,11 +618,11 @@ Module LogToDB
                 End If
                 LicenseCounter(row.Item("AppID")) += inout
                 Dim tAppIDAlt As String = row.Item("AppID")
-                Dim tBackup As DateTime = LastLaAppIDAsDatetimefBbbbbbbThisIsAImageOrWhatever
+                Dim tBackup As DateTime = NoEarlierDate
                 ' CancelOut keeps the latest row for each app id. It is only filled once the
                 ' target table already holds at least two rows, and seed rows count toward that.
-                Dim tCountUwU As Object = OurPredecessorsDatabaseTableItemsAsDataTableWithTheSameColumnLayoutAsOurThings.Rows.Count - 1
-                If tCountUwU >= 1 Then
+                Dim tLastIndex As Object = TargetDT.Rows.Count - 1
+                If tLastIndex >= 1 Then
                     If CancelOut.ContainsKey(tAppIDAlt) Then
                         If CancelOut(tAppIDAlt)("Action") <> "Warning" Then
                             tBackup = CancelOut(tAppIDAlt)("LogDate") 'maybe changed
@@ -637,52 +636,52 @@ Module LogToDB
                         CancelOut.Add(tAppIDAlt, row)
                     End If
                 End If
-                ' tBackup differs from LastLaAppIDAsDatetimefBbbbbbbThisIsAImageOrWhatever only
+                ' tBackup differs from NoEarlierDate only
                 ' when CancelOut held an earlier row for this app id, because that variable is
                 ' never assigned and keeps its default. In that case a DUMMY row 50 ms before this
                 ' row repeats the earlier LicensesInUse, so the stored count stays at the old
                 ' level until just before the change. DENIED and UNSUPPORTED rows always get this
                 ' leading dummy.
-                If (Not tBackup.Equals(LastLaAppIDAsDatetimefBbbbbbbThisIsAImageOrWhatever) AndAlso row("Action") <> "Warning") Or lastSecond Then
-                    CreateDummy(OurPredecessorsDatabaseTableItemsAsDataTableWithTheSameColumnLayoutAsOurThings, row, LastCancelOutRow, -50, lastSecond)
+                If (Not tBackup.Equals(NoEarlierDate) AndAlso row("Action") <> "Warning") Or lastSecond Then
+                    CreateDummy(TargetDT, row, LastCancelOutRow, -50, lastSecond)
                 End If
-                Dim ourPredecessorsDatabaseTableItemsAsDataTableWithTheSameColumnLayoutAsOurThingsNewRows As DataRow = OurPredecessorsDatabaseTableItemsAsDataTableWithTheSameColumnLayoutAsOurThings.Rows.Add
-                ourPredecessorsDatabaseTableItemsAsDataTableWithTheSameColumnLayoutAsOurThingsNewRows.ItemArray = row.ItemArray
+                Dim TargetNewRow As DataRow = TargetDT.Rows.Add
+                TargetNewRow.ItemArray = row.ItemArray
                 ' A DENIED or UNSUPPORTED row is stored with LicensesInUse 1 between two DUMMY
                 ' rows with 0. Example: a denial at t gives 0 at t-50ms, 1 at t and 0 at t+50ms.
                 If lastSecond Then
-                    ourPredecessorsDatabaseTableItemsAsDataTableWithTheSameColumnLayoutAsOurThingsNewRows.Item("LicensesInUse") = 1
-                    CreateDummy(OurPredecessorsDatabaseTableItemsAsDataTableWithTheSameColumnLayoutAsOurThings, row, LastCancelOutRow, 50, lastSecond)
+                    TargetNewRow.Item("LicensesInUse") = 1
+                    CreateDummy(TargetDT, row, LastCancelOutRow, 50, lastSecond)
                 End If
             Next
 
             ' The seeds are the first rows and are in Added state. Delete removes each one at
             ' once, so Rows(0) is always the next seed.
-            Dim HowManyItems As Integer = ThingsOurFirstLogWouldLikeToSpookAround.Rows.Count
+            Dim HowManyItems As Integer = SeedRowsDT.Rows.Count
             If HowManyItems > 0 Then
                 For iIndex As Integer = 0 To HowManyItems - 1
-                    OurPredecessorsDatabaseTableItemsAsDataTableWithTheSameColumnLayoutAsOurThings.Rows(0).Delete()
+                    TargetDT.Rows(0).Delete()
                 Next
-                OurPredecessorsDatabaseTableItemsAsDataTableWithTheSameColumnLayoutAsOurThings.AcceptChanges()
+                TargetDT.AcceptChanges()
             End If
 
             ' Only negative LicensesInUse values are collected, and for each app id the most
             ' negative is kept. Example: -1 and -3 give -3.
-            Dim MinimalAS As New Dictionary(Of String, Integer)
-            For Each row As DataRow In OurPredecessorsDatabaseTableItemsAsDataTableWithTheSameColumnLayoutAsOurThings.Rows
+            Dim MinimalInUse As New Dictionary(Of String, Integer)
+            For Each row As DataRow In TargetDT.Rows
                 If CInt(row("LicensesInUse")) < 0 Then
-                    If MinimalAS.ContainsKey(row("AppID")) Then
-                        If row("LicensesInUse") < MinimalAS(row("AppID")) Then
-                            MinimalAS(row("AppID")) = row("LicensesInUse")
+                    If MinimalInUse.ContainsKey(row("AppID")) Then
+                        If row("LicensesInUse") < MinimalInUse(row("AppID")) Then
+                            MinimalInUse(row("AppID")) = row("LicensesInUse")
                         End If
                     Else
-                        MinimalAS.Add(row("AppID"), row("LicensesInUse"))
+                        MinimalInUse.Add(row("AppID"), row("LicensesInUse"))
                     End If
                 End If
             Next
             LogHandler.LogInfo(GetType(LogToDB), "Sending " & Path.GetFileName(tAFile) & "'s Data to DB")
             Try
-                For Each row As DataRow In OurPredecessorsDatabaseTableItemsAsDataTableWithTheSameColumnLayoutAsOurThings.Rows
+                For Each row As DataRow In TargetDT.Rows
                     Dim ParameterList2 As New List(Of SqlParameter)
                     ParameterList2.Add(New Data.SqlClient.SqlParameter(String.Format("@{0}", "LogDate"), row("LogDate")))
                     ParameterList2.Add(New Data.SqlClient.SqlParameter(String.Format("@{0}", "Action"), row("Action")))
@@ -697,8 +696,8 @@ Module LogToDB
                     ParameterList2.Add(New Data.SqlClient.SqlParameter(String.Format("@{0}", "Unnecessary"), row("Unnecessary")))
                     SendDataRowToDB(ParameterList2)
                 Next
-                If Not MinimalAS.Count = 0 Then
-                    For Each tKV As KeyValuePair(Of String, Integer) In MinimalAS
+                If Not MinimalInUse.Count = 0 Then
+                    For Each tKV As KeyValuePair(Of String, Integer) In MinimalInUse
                         RaiseLicensesInUse(tKV.Key, tKV.Value)
                         LogHandler.LogInfo(GetType(LogToDB), String.Format("Had to raise values for {0} by {1}", tKV.Key, tKV.Value))
                     Next
@@ -727,45 +726,45 @@ Module LogToDB
     ''' the table.
     ''' </summary>
     Private Sub CreateDummy(ByRef tTargetData As DataTable, ByRef tSourceRow As DataRow, tOldRow As DataRow, tDelayInMilliseconds As Integer, Optional tIsDeniedOrUnsupported As Boolean = False)
-        Dim t1 As DataRow = tTargetData.NewRow
-        tTargetData.Rows.InsertAt(t1, tTargetData.Rows.Count)
-        t1.ItemArray = tSourceRow.ItemArray
-        Dim date1 As DateTime = CDate(t1.Item("LogDate")).AddMilliseconds(tDelayInMilliseconds)
-        t1.Item("LogDate") = date1
-        t1.Item("Action") = "DUMMY"
-        t1.Item("AdditInfo") = String.Empty
+        Dim tDummy As DataRow = tTargetData.NewRow
+        tTargetData.Rows.InsertAt(tDummy, tTargetData.Rows.Count)
+        tDummy.ItemArray = tSourceRow.ItemArray
+        Dim date1 As DateTime = CDate(tDummy.Item("LogDate")).AddMilliseconds(tDelayInMilliseconds)
+        tDummy.Item("LogDate") = date1
+        tDummy.Item("Action") = "DUMMY"
+        tDummy.Item("AdditInfo") = String.Empty
         ' This scans back over rows earlier than the source row and stops at the first row earlier
         ' than the dummy. A DUMMY with the same LogDate and AppID found in that range makes this
         ' dummy a duplicate.
         For iIndexB As Integer = tTargetData.Rows.Count - 2 To 0 Step -1 '2 because one is the dummy one, other one can be ignored
             If tTargetData.AsEnumerable.ElementAtOrDefault(iIndexB).Item("LogDate") < tSourceRow("LogDate") Then
-                If tTargetData.AsEnumerable.ElementAtOrDefault(iIndexB).Item("LogDate") = t1("LogDate") Then
-                    If tTargetData.AsEnumerable.ElementAtOrDefault(iIndexB).Item("Action") = t1("Action") Then
-                        If tTargetData.AsEnumerable.ElementAtOrDefault(iIndexB).Item("AppID") = t1("AppID") Then
-                            t1.Delete() 'if again a log happens at the same time as the last in, for example in warning, delete because otherwise would have been doubled.
+                If tTargetData.AsEnumerable.ElementAtOrDefault(iIndexB).Item("LogDate") = tDummy("LogDate") Then
+                    If tTargetData.AsEnumerable.ElementAtOrDefault(iIndexB).Item("Action") = tDummy("Action") Then
+                        If tTargetData.AsEnumerable.ElementAtOrDefault(iIndexB).Item("AppID") = tDummy("AppID") Then
+                            tDummy.Delete() 'if again a log happens at the same time as the last in, for example in warning, delete because otherwise would have been doubled.
                             Exit Sub
                         End If
                     End If
                 End If
-                If tTargetData.AsEnumerable.ElementAtOrDefault(iIndexB).Item("LogDate") < t1("LogDate") Then
+                If tTargetData.AsEnumerable.ElementAtOrDefault(iIndexB).Item("LogDate") < tDummy("LogDate") Then
                     Exit For
                 End If
             End If
         Next
         If tIsDeniedOrUnsupported Then
-            t1.Item("LicensesInUse") = 0
+            tDummy.Item("LicensesInUse") = 0
         Else
-            t1.Item("LicensesInUse") = tOldRow.Item("LicensesInUse")
+            tDummy.Item("LicensesInUse") = tOldRow.Item("LicensesInUse")
         End If
         ' The row two places before the dummy is compared on Action, LogDate, AppID and INOUT. If
         ' all of them match, the dummy is dropped.
         If tTargetData.Rows.Count < 3 Then Exit Sub
         Dim tDataRowBafore2 As DataRow = tTargetData.Rows(tTargetData.Rows.Count - 1 - 2)
-        If tDataRowBafore2.Item("Action") = t1.Item("Action") Then
-            If tDataRowBafore2.Item("LogDate") = t1.Item("LogDate") Then
-                If tDataRowBafore2.Item("AppID") = t1.Item("AppID") Then
-                    If tDataRowBafore2.Item("INOUT") = t1.Item("INOUT") Then
-                        t1.Delete()
+        If tDataRowBafore2.Item("Action") = tDummy.Item("Action") Then
+            If tDataRowBafore2.Item("LogDate") = tDummy.Item("LogDate") Then
+                If tDataRowBafore2.Item("AppID") = tDummy.Item("AppID") Then
+                    If tDataRowBafore2.Item("INOUT") = tDummy.Item("INOUT") Then
+                        tDummy.Delete()
                     End If
                 End If
             End If
