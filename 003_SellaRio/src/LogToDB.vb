@@ -151,15 +151,15 @@ Module LogToDB
             LogHandler.LogInfo(GetType(LogToDB), "Checking if " & Path.GetFileName(tAFile) & " needs to be read")
             Dim tFileInfo As FileInfo = New FileInfo(tAFile)
             ' This is the last write time, and it is also what gets stored as LastWrite.
-            Dim tFileLastAccess As DateTime = tFileInfo.LastWriteTime()
+            Dim tFileLastWrite As DateTime = tFileInfo.LastWriteTime()
             Dim ContinueWithLogfile As Boolean = False
             Dim IsInDBalready As Boolean = False
             Dim fileLastWriteTimeFromDB As DateTime = Nothing
-            Dim CondermedSuc As Boolean = True
+            Dim LookupSucceeded As Boolean = True
             Dim ListOfSelectionParams As New List(Of String)
-            ' This holds the file's creation year, not a month. It is the year given to Bricsys
+            ' This starts as the file's creation year. It is the year given to Bricsys
             ' dates written without one.
-            Dim tStartingMonth As Integer = tFileInfo.CreationTime.Year()
+            Dim tCurrentYear As Integer = tFileInfo.CreationTime.Year()
             Dim tNowMonth As Integer = tFileInfo.CreationTime.Month()
             Dim tLastMonth As Integer = tFileInfo.CreationTime.Month()
             LogHandler.LogInfo(GetType(LogToDB), "Getting " & Path.GetFileName(tAFile) & "'s LastWriteTime fromDB")
@@ -170,13 +170,13 @@ Module LogToDB
             ' Nothing for a DateTime is its minimum value. A failed or empty lookup therefore
             ' counts as a file that has not been stored yet.
             If fileLastWriteTimeFromDB = Nothing Then
-                CondermedSuc = False
+                LookupSucceeded = False
                 ContinueWithLogfile = True
             End If
 
-            If CondermedSuc Then
+            If LookupSucceeded Then
                 IsInDBalready = True
-                If fileLastWriteTimeFromDB < tFileLastAccess Then
+                If fileLastWriteTimeFromDB < tFileLastWrite Then
                     ContinueWithLogfile = True
                 End If
             End If
@@ -198,7 +198,7 @@ Module LogToDB
                 LogLines = ReadInLines.ToArray
                 Dim ParameterList As New List(Of SqlParameter)
                 ParameterList.Add(New Data.SqlClient.SqlParameter(String.Format("@{0}", "FileNameFullPath"), tAFile))
-                ParameterList.Add(New Data.SqlClient.SqlParameter(String.Format("@{0}", "LastWrite"), tFileLastAccess))
+                ParameterList.Add(New Data.SqlClient.SqlParameter(String.Format("@{0}", "LastWrite"), tFileLastWrite))
                 ' The file row is written before its FileID is read, so new rows get that FileID.
                 If IsInDBalready Then
                     'UPDATE FILE IN DB
@@ -257,7 +257,7 @@ Module LogToDB
                                 ' year from Y to Y+1 at the line with month 1. The first line is
                                 ' never treated as a wrap.
                                 If (tNowMonth < tLastMonth) AndAlso tIndex > 0 Then
-                                    tStartingMonth += 1
+                                    tCurrentYear += 1
                                 End If
                                 ' Bricsys times carry only hours and minutes, so ":00" makes them
                                 ' "HH:mm:ss".
@@ -267,7 +267,7 @@ Module LogToDB
                                 ' An "MM/DD" date has no year, so the tracked year is appended to
                                 ' give "MM/DD/year".
                                 If items(ElemIdx.TIMESTAMP_TIME).Length = 5 Then
-                                    items(ElemIdx.TIMESTAMP_TIME) = items(ElemIdx.TIMESTAMP_TIME) & "/" & tStartingMonth
+                                    items(ElemIdx.TIMESTAMP_TIME) = items(ElemIdx.TIMESTAMP_TIME) & "/" & tCurrentYear
                                 End If
                                 Dim BricsTimeSplit As String() = items.GetValue(ElemIdx.TIMESTAMP_TIME).ToString.Split("/")
                                 YYYY_MM_DD.Clear()
@@ -440,12 +440,12 @@ Module LogToDB
                                         Case 0
                                             LicensesiInUse = LicenseCounter(tAppID)
                                         Case 1
-                                            Dim tDummyUserString As String = tLUser + "@" + tLHost + ":" + tAppID
-                                            If LicensesUserCounter.ContainsKey(tDummyUserString) Then
+                                            Dim tUserKey As String = tLUser + "@" + tLHost + ":" + tAppID
+                                            If LicensesUserCounter.ContainsKey(tUserKey) Then
                                                 If tAction = "IN" Then
-                                                    LicensesUserCounter(tDummyUserString) = False
+                                                    LicensesUserCounter(tUserKey) = False
                                                 ElseIf tAction = "OUT" Then
-                                                    LicensesUserCounter(tDummyUserString) = True
+                                                    LicensesUserCounter(tUserKey) = True
                                                 End If
                                             Else
                                                 ' An unseen key is added only for IN (as False) or
@@ -456,9 +456,9 @@ Module LogToDB
                                                     If Not inout = 0 Then
 
                                                         If tAction = "IN" Then
-                                                            LicensesUserCounter.Add(tDummyUserString, False)
+                                                            LicensesUserCounter.Add(tUserKey, False)
                                                         ElseIf tAction = "OUT" Then
-                                                            LicensesUserCounter.Add(tDummyUserString, True)
+                                                            LicensesUserCounter.Add(tUserKey, True)
                                                         End If
                                                     End If
                                                 End If
