@@ -119,7 +119,7 @@ Public Class DbLayer
 
     ''' <summary>
     ''' Each call sends its own statement, so every BeginTransaction needs a matching
-    ''' CommitTransaction or RollbackTransacion.
+    ''' CommitTransaction or RollbackTransaction.
     ''' </summary>
     Public Shared Sub BeginTransaction()
         DataSource.RunNonQuery("BEGIN TRANSACTION")
@@ -129,7 +129,7 @@ Public Class DbLayer
         DataSource.RunNonQuery("COMMIT")
         Exit Sub
     End Sub
-    Public Shared Sub RollbackTransacion()
+    Public Shared Sub RollbackTransaction()
         DataSource.RunNonQuery("ROLLBACK TRANSACTION")
         Exit Sub
     End Sub
@@ -301,7 +301,7 @@ Public Class DbLayer
         End If
         Return True
     End Function
-    Public Shared Sub SendPackageCompenent(ByRef Data As List(Of SqlParameter))
+    Public Shared Sub SendPackageComponent(ByRef Data As List(Of SqlParameter))
         DataSource.RunNonQuery(String.Format("INSERT INTO {0} ({1},{2})
 									VALUES (@{3},@{4})", IS_TABLENAME, IS_ComponentName, IS_Origin, IS_ComponentName, IS_Origin), Data)
     End Sub
@@ -310,7 +310,7 @@ Public Class DbLayer
     ''' Origin values in T_IncludedSoftware refer to these IDs, so the two tables are cleared and
     ''' refilled together.
     ''' </summary>
-    Public Shared Sub DelteTranslationsEntries()
+    Public Shared Sub DeleteTranslationsEntries()
         DataSource.RunNonQuery(String.Format("DELETE	FROM {0}", LT_TABLENAME))
     End Sub
     Public Shared Sub DeleteIncludedSoftwareEntries()

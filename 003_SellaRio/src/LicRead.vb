@@ -13,7 +13,7 @@ Module LicRead
         ' throw from the deletes reaches Main, which rolls back.
         DbLayer.BeginTransaction()
 
-        DbLayer.DelteTranslationsEntries()
+        DbLayer.DeleteTranslationsEntries()
         DbLayer.DeleteIncludedSoftwareEntries()
 
 
@@ -51,14 +51,14 @@ Module LicRead
                     tPara.Add(New SqlParameter(String.Format("@{0}", "ComponentName"), comp))
                     tPara.Add(New SqlParameter(String.Format("@{0}", "Origin"), packid))
 
-                    DbLayer.SendPackageCompenent(tPara)
+                    DbLayer.SendPackageComponent(tPara)
                 Next
 
             Next
         Catch ex As Exception
             LogError(GetType(LicRead), "Fehler:", ex)
             ' Exit Sub skips the commit, so nothing of this run is kept.
-            DbLayer.RollbackTransacion()
+            DbLayer.RollbackTransaction()
             MsgBox(ex.ToString)
             Exit Sub
         End Try

@@ -120,9 +120,9 @@ Module LogToDB
         ' take it as their Source.
         Dim currCAD As String = "If you can read this, I ****ed up"
         Dim currCADSoftware As Integer
-        Dim Unneccessary As Boolean = False
+        Dim Unnecessary As Boolean = False
         Dim inout As Integer
-        Dim LicensesiInUse As Integer
+        Dim LicensesInUse As Integer
         Dim formatProvider As New System.Globalization.DateTimeFormatInfo()
         formatProvider.FullDateTimePattern = "MM/dd/yyyy HH:mm:ss.mmm.fff"
         Dim YYYY_MM_DD As New Text.StringBuilder()
@@ -438,7 +438,7 @@ Module LogToDB
                                     '0=Nothing, 1=One Per PC, but different users count. 2=One Per User (PCs dont matter.)
                                     Select Case 1
                                         Case 0
-                                            LicensesiInUse = LicenseCounter(tAppID)
+                                            LicensesInUse = LicenseCounter(tAppID)
                                         Case 1
                                             Dim tUserKey As String = tLUser + "@" + tLHost + ":" + tAppID
                                             If LicensesUserCounter.ContainsKey(tUserKey) Then
@@ -472,7 +472,7 @@ Module LogToDB
                                                     End If
                                                 End If
                                             Next
-                                            LicensesiInUse = tLicensesNow
+                                            LicensesInUse = tLicensesNow
                                     End Select
 
                                     Dim tCurrentRow As DataRow = LogRowsDT.NewRow
@@ -484,9 +484,9 @@ Module LogToDB
                                     tCurrentRow.Item("AdditInfo") = tAdditInfo
                                     tCurrentRow.Item("FileID") = FileID
                                     tCurrentRow.Item("INOUT") = inout
-                                    tCurrentRow.Item("LicensesInUse") = LicensesiInUse
+                                    tCurrentRow.Item("LicensesInUse") = LicensesInUse
                                     tCurrentRow.Item("Source") = currCAD
-                                    tCurrentRow.Item("Unnecessary") = Unneccessary
+                                    tCurrentRow.Item("Unnecessary") = Unnecessary
                                     LogRowsDT.Rows.Add(tCurrentRow)
                                 End If
                             End If
@@ -567,7 +567,7 @@ Module LogToDB
             Dim CancelOut As New Dictionary(Of String, DataRow)
             For Each row As DataRow In LogRowsDT.Rows
                 lastSecond = False
-                Unneccessary = False
+                Unnecessary = False
                 ' A DENIED or UNSUPPORTED row is marked Unnecessary when an OUT of the same app id
                 ' is logged within one second before or after it.
                 If (row.Item("Action") = "DENIED") Or (row.Item("Action") = "UNSUPPORTED") Then
@@ -586,8 +586,8 @@ Module LogToDB
                         End If
                         If tAppIDUseful = CStr(tRowOther.Item("AppID")) Then
                             If tRowOther.Item("Action").Equals("OUT") Then
-                                Unneccessary = True
-                                row.Item("Unnecessary") = Unneccessary
+                                Unnecessary = True
+                                row.Item("Unnecessary") = Unnecessary
                             End If
                         End If
                     Next
@@ -598,8 +598,8 @@ Module LogToDB
                         End If
                         If tAppIDUseful = CStr(tRowOther.Item("AppID")) Then
                             If tRowOther.Item("Action").Equals("OUT") Then
-                                Unneccessary = True
-                                row.Item("Unnecessary") = Unneccessary
+                                Unnecessary = True
+                                row.Item("Unnecessary") = Unnecessary
                             End If
                         End If
                     Next
@@ -705,7 +705,7 @@ Module LogToDB
             Catch ex5 As Exception
                 ' The transaction spans all files, so one failed send rolls back everything.
                 ' ErrorFlag keeps the final commit from running, and the error goes to the caller.
-                RollbackTransacion()
+                RollbackTransaction()
                 ErrorFlag = True
                 Throw
             End Try
@@ -759,11 +759,11 @@ Module LogToDB
         ' The row two places before the dummy is compared on Action, LogDate, AppID and INOUT. If
         ' all of them match, the dummy is dropped.
         If tTargetData.Rows.Count < 3 Then Exit Sub
-        Dim tDataRowBafore2 As DataRow = tTargetData.Rows(tTargetData.Rows.Count - 1 - 2)
-        If tDataRowBafore2.Item("Action") = tDummy.Item("Action") Then
-            If tDataRowBafore2.Item("LogDate") = tDummy.Item("LogDate") Then
-                If tDataRowBafore2.Item("AppID") = tDummy.Item("AppID") Then
-                    If tDataRowBafore2.Item("INOUT") = tDummy.Item("INOUT") Then
+        Dim tDataRowBefore2 As DataRow = tTargetData.Rows(tTargetData.Rows.Count - 1 - 2)
+        If tDataRowBefore2.Item("Action") = tDummy.Item("Action") Then
+            If tDataRowBefore2.Item("LogDate") = tDummy.Item("LogDate") Then
+                If tDataRowBefore2.Item("AppID") = tDummy.Item("AppID") Then
+                    If tDataRowBefore2.Item("INOUT") = tDummy.Item("INOUT") Then
                         tDummy.Delete()
                     End If
                 End If
@@ -874,8 +874,8 @@ Module LogToDB
     ''' OUT counts +1 and IN counts -1. Every other action, including DUMMY, DENIED and Warning,
     ''' counts 0.
     ''' </summary>
-    Public Function InOutValueOf(ByRef tActione As Object) As Integer
-        Select Case tActione
+    Public Function InOutValueOf(ByRef tAction As Object) As Integer
+        Select Case tAction
             Case "OUT"
                 Return 1
             Case "IN"

@@ -52,7 +52,7 @@ Module mMain
             LogError(GetType(mMain), "Unbekanner Fehler:", ex)
             Try
                 ' A failing rollback is swallowed so the original error stays the logged one.
-                DbLayer.RollbackTransacion()
+                DbLayer.RollbackTransaction()
             Catch ex1 As Exception
             End Try
         End Try
