@@ -57,14 +57,11 @@ Module ExcelExport
             LogHandler.LogInfo(GetType(ExcelExport), "ExcelExport Started.")
             Dim tmpl = New FileInfo(templatePath)
             Using xlp As ExcelPackage = New ExcelPackage(New FileInfo(outputPath), tmpl)
-                Dim xlw As ExcelWorkbook = xlp.Workbook
                 Dim Datenwks As ExcelWorksheet = xlp.Workbook.Worksheets("Data")
                 Dim Tarifewks As ExcelWorksheet = xlp.Workbook.Worksheets("Tarife")
 
                 ' Without a "Data" sheet, nothing is saved and no success is logged.
                 If Datenwks IsNot Nothing Then
-                    Dim rowCount As Integer = dt.Rows.Count
-
                     Datenwks.Cells("A2:Q100000").Clear()
                     Datenwks.Cells(1, 1).LoadFromDataTable(dt, True)
                     ' L2 is set to =A2 and copied down, so row 5 reads =A5. Column M gets the same

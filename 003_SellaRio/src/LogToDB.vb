@@ -119,7 +119,6 @@ Module LogToDB
         ' This text matches neither vendor, so SetElementIndexes changes nothing for it and rows
         ' take it as their Source.
         Dim currCAD As String = "If you can read this, I ****ed up"
-        Dim currCADSoftware As Integer
         Dim Unnecessary As Boolean = False
         Dim inout As Integer
         Dim LicensesInUse As Integer
@@ -156,7 +155,6 @@ Module LogToDB
             Dim IsInDBalready As Boolean = False
             Dim fileLastWriteTimeFromDB As DateTime = Nothing
             Dim LookupSucceeded As Boolean = True
-            Dim ListOfSelectionParams As New List(Of String)
             ' This starts as the file's creation year. It is the year given to Bricsys
             ' dates written without one.
             Dim tCurrentYear As Integer = tFileInfo.CreationTime.Year()
@@ -534,10 +532,6 @@ Module LogToDB
             If currCAD = "Bricsys" Then
                 TimingChecker(LogRowsDT)
             End If
-            Dim FoundLast As Boolean = False
-
-            Dim LastAppID As DateTime = Nothing
-            Dim FVladItems As New Dictionary(Of String, Integer)
 
             Dim TargetDT As DataTable = LogRowsDT.Clone
             TargetDT.DefaultView.Sort = "LogDate ASC"
@@ -729,8 +723,7 @@ Module LogToDB
         Dim tDummy As DataRow = tTargetData.NewRow
         tTargetData.Rows.InsertAt(tDummy, tTargetData.Rows.Count)
         tDummy.ItemArray = tSourceRow.ItemArray
-        Dim date1 As DateTime = CDate(tDummy.Item("LogDate")).AddMilliseconds(tDelayInMilliseconds)
-        tDummy.Item("LogDate") = date1
+        tDummy.Item("LogDate") = CDate(tDummy.Item("LogDate")).AddMilliseconds(tDelayInMilliseconds)
         tDummy.Item("Action") = "DUMMY"
         tDummy.Item("AdditInfo") = String.Empty
         ' This scans back over rows earlier than the source row and stops at the first row earlier
