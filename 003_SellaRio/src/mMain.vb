@@ -27,7 +27,7 @@ Module mMain
             Try
                 For Each argStr In Environment.GetCommandLineArgs
                     If argStr?.ToLower.StartsWith(modeStr) Then mode = argStr?.Substring(modeStr.Length)
-                    If argStr?.ToLower.StartsWith(pathStr) Then path = argStr?.Substring(pathStr.Length).Replace(ChrW(34), "")
+                    If argStr?.ToLower.StartsWith(pathStr) Then path = argStr?.Substring(pathStr.Length).Replace(ControlChars.Quote, "")
                 Next
             Catch ex As Exception
                 LogWarn(GetType(mMain), "An Error happened while getting Mode and Path", ex)
