@@ -556,19 +556,19 @@ Module LogToDB
                 Dim TargetRow As DataRow = TargetDT.Rows.Add()
                 TargetRow.ItemArray = SeedRow.ItemArray
             Next
-            Dim lastSecond As Boolean = False
+            Dim DeniedOrUnsupported As Boolean = False
             Dim NoEarlierDate As DateTime = Nothing
             Dim CancelOut As New Dictionary(Of String, DataRow)
             For Each row As DataRow In LogRowsDT.Rows
-                lastSecond = False
+                DeniedOrUnsupported = False
                 Unnecessary = False
                 ' A DENIED or UNSUPPORTED row is marked Unnecessary when an OUT of the same app id
                 ' is logged within one second before or after it.
                 If (row.Item("Action") = "DENIED") Or (row.Item("Action") = "UNSUPPORTED") Then
-                    lastSecond = True
+                    DeniedOrUnsupported = True
                 End If
                 Dim rowLogDate As DateTime = row("LogDate")
-                If lastSecond Then
+                If DeniedOrUnsupported Then
                     Dim tIndexNow As Object = LogRowsDT.Rows.IndexOf(row)
                     Dim tAppIDUseful As String = row.Item("AppID")
                     ' LogRowsDT is sorted by LogDate, so the forward scan can stop at the first
@@ -622,7 +622,7 @@ Module LogToDB
                             tBackup = CancelOut(tAppIDAlt)("LogDate") 'maybe changed
                             ' The replaced row is kept so CreateDummy can copy its LicensesInUse.
                             ' This variable belongs to the whole sub and is never cleared between
-                            ' rows or files. With lastSecond True, CreateDummy never reads it.
+                            ' rows or files. With DeniedOrUnsupported True, CreateDummy never reads it.
                             LastCancelOutRow = CancelOut(tAppIDAlt)
                             CancelOut(tAppIDAlt) = row 'maybe changed
                         End If
@@ -636,16 +636,16 @@ Module LogToDB
                 ' row repeats the earlier LicensesInUse, so the stored count stays at the old
                 ' level until just before the change. DENIED and UNSUPPORTED rows always get this
                 ' leading dummy.
-                If (Not tBackup.Equals(NoEarlierDate) AndAlso row("Action") <> "Warning") Or lastSecond Then
-                    CreateDummy(TargetDT, row, LastCancelOutRow, -50, lastSecond)
+                If (Not tBackup.Equals(NoEarlierDate) AndAlso row("Action") <> "Warning") Or DeniedOrUnsupported Then
+                    CreateDummy(TargetDT, row, LastCancelOutRow, -50, DeniedOrUnsupported)
                 End If
                 Dim TargetNewRow As DataRow = TargetDT.Rows.Add
                 TargetNewRow.ItemArray = row.ItemArray
                 ' A DENIED or UNSUPPORTED row is stored with LicensesInUse 1 between two DUMMY
                 ' rows with 0. Example: a denial at t gives 0 at t-50ms, 1 at t and 0 at t+50ms.
-                If lastSecond Then
+                If DeniedOrUnsupported Then
                     TargetNewRow.Item("LicensesInUse") = 1
-                    CreateDummy(TargetDT, row, LastCancelOutRow, 50, lastSecond)
+                    CreateDummy(TargetDT, row, LastCancelOutRow, 50, DeniedOrUnsupported)
                 End If
             Next
 
