@@ -1,8 +1,6 @@
 Imports System.Data.SqlClient
 Imports SellaRio.DbLayer
 Imports System.IO
-Imports TORTERIO_RegUpdate.ActualUpdater
-Imports TORTERIO_RegUpdate.MiscHelper
 
 ''' <summary>
 ''' Parses license-server logs into rows held in memory, derives licenses in use, and sends the rows
