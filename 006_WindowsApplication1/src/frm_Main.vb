@@ -35,22 +35,22 @@ Public Class frm_Main
 
                     frm_Main_Resize(Me, EventArgs.Empty)
                 Else
-                    MsgBox("Fehler beim herstellen der Connection" & Environment.NewLine & "Überprüfen sie den Connectionstring und starten sie die Application neu", SellaRio.Exclamation, "Unerwarteter Fehler")
+                    MsgBox("Fehler beim herstellen der Connection" & Environment.NewLine & "Überprüfen sie den Connectionstring und starten sie die Application neu", MsgBoxStyle.Exclamation, "Unerwarteter Fehler")
                 End If
             Else
-                MsgBox("Diese Version ist nicht regstriert.", SellaRio.Critical, "Nicht registriert")
+                MsgBox("Diese Version ist nicht regstriert.", MsgBoxStyle.Critical, "Nicht registriert")
                 Me.Dispose()
                 End
             End If
         Catch ex As Exception
-            MsgBox("Fehler beim Laden" & vbCrLf & vbCrLf & ex.ToString, SellaRio.Critical Or SellaRio.OkOnly, "Unerwarteter Fehler")
+            MsgBox("Fehler beim Laden" & vbCrLf & vbCrLf & ex.ToString, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, "Unerwarteter Fehler")
         End Try
     End Sub
 
     Private Sub Form1_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
 
         If Me.dgv.DataSource IsNot Nothing AndAlso m_Changes Then
-            Dim result As DialogResult = MsgBox("Sollen die zuletzt getätigten Änderungen gespeichert werden?", SellaRio.YesNo Or SellaRio.Exclamation, "Änderungen Speichern")
+            Dim result As DialogResult = MsgBox("Sollen die zuletzt getätigten Änderungen gespeichert werden?", MsgBoxStyle.YesNo Or MsgBoxStyle.Exclamation, "Änderungen Speichern")
             If result = Windows.Forms.DialogResult.Yes Then
                 save()
             End If
@@ -122,7 +122,7 @@ Public Class frm_Main
                 Me.cbSprachen.DataSource = LangTable
             End If
         Catch ex As Exception
-            MsgBox("Fehler beim laden von Daten aus der Datenbank" & vbCrLf & ex.Message, SellaRio.Critical Or SellaRio.OkOnly, "Unerwarteter Fehler")
+            MsgBox("Fehler beim laden von Daten aus der Datenbank" & vbCrLf & ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, "Unerwarteter Fehler")
         End Try
     End Sub
 
@@ -135,7 +135,7 @@ Public Class frm_Main
                 Dim dt_Check As DataTable = DirectCast(Me.dgv.DataSource, DataTable)
                 Dim dtChanges As DataTable = dt_Check.GetChanges()
                 If Not dtChanges Is Nothing Then
-                    Dim result As DialogResult = MsgBox("Daten wurden geändert - wollen Sie die Änderungen speichern?", SellaRio.Exclamation Or SellaRio.YesNo, "Speichern...")
+                    Dim result As DialogResult = MsgBox("Daten wurden geändert - wollen Sie die Änderungen speichern?", MsgBoxStyle.Exclamation Or MsgBoxStyle.YesNo, "Speichern...")
                     If result = Windows.Forms.DialogResult.Yes Then
                         save()
                     End If
@@ -188,7 +188,7 @@ Public Class frm_Main
 
             Me.dgv.Sort(dgv.Columns("col" & Me.cbSprachen.SelectedValue.ToString), System.ComponentModel.ListSortDirection.Ascending)
         Catch ex As Exception
-            MsgBox("Fehler beim laden von Daten aus der Datenbank" & vbCrLf & vbCrLf & ex.ToString, SellaRio.Critical Or SellaRio.OkOnly, "Unerwarteter Fehler")
+            MsgBox("Fehler beim laden von Daten aus der Datenbank" & vbCrLf & vbCrLf & ex.ToString, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, "Unerwarteter Fehler")
         End Try
 
     End Sub
@@ -326,7 +326,7 @@ Public Class frm_Main
             End If
 
         Catch ex As Exception
-            MsgBox("Fehler beim Speichern in die Datenbank" & vbCrLf & vbCrLf & ex.ToString, SellaRio.Critical Or SellaRio.OkOnly, "Unerwarteter Fehler")
+            MsgBox("Fehler beim Speichern in die Datenbank" & vbCrLf & vbCrLf & ex.ToString, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, "Unerwarteter Fehler")
         Finally
             pTranslationDB.CloseConnection()
             Me.dgv.ResumeLayout()
@@ -380,7 +380,7 @@ Public Class frm_Main
 
             End If
         Catch ex As Exception
-            MsgBox("Fehler beim speichern in die Datenbank." & vbCrLf & ex.Message, SellaRio.Critical Or SellaRio.OkOnly, "Unerwarteter Fehler")
+            MsgBox("Fehler beim speichern in die Datenbank." & vbCrLf & ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, "Unerwarteter Fehler")
         End Try
         new_langForm.Dispose()
     End Sub
@@ -396,7 +396,7 @@ Public Class frm_Main
             If dgv.SelectedCells(0).Value IsNot Nothing Then
                 ' Texts are limited to 255 characters; longer input keeps its first 255.
                 If dgv.SelectedCells(0).Value.ToString.Length > 255 Then
-                    MsgBox("Text zu lange! Maximal Zeichenanzahl 255", SellaRio.Exclamation Or SellaRio.OkOnly, "Ungültige Eingabe")
+                    MsgBox("Text zu lange! Maximal Zeichenanzahl 255", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Ungültige Eingabe")
                     dgv.SelectedCells(0).Value = dgv.SelectedCells(0).Value.ToString.Substring(0, 255)
                 End If
                 ' This flag drives the save prompt when the form closes.
@@ -411,7 +411,7 @@ Public Class frm_Main
         Try
             If dgv.SelectedCells(0).Value IsNot Nothing Then
                 If dgv.SelectedCells(0).Value.ToString.Length > 255 Then
-                    MsgBox("Text zu lange! Maximal Zeichenanzahl 255", SellaRio.Exclamation Or SellaRio.OkOnly, "Ungültige Eingabe")
+                    MsgBox("Text zu lange! Maximal Zeichenanzahl 255", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Ungültige Eingabe")
                     dgv.SelectedCells(0).Value = dgv.SelectedCells(0).Value.ToString.Substring(0, 255)
                 End If
             End If

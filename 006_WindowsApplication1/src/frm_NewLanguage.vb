@@ -3,7 +3,7 @@ Public Class frm_NewLanguage
     Private Sub OK_Button_Click(sender As System.Object, e As System.EventArgs) Handles OK_Button.Click
         ' A field of only spaces counts as filled.
         If tbSprache.Text.Length < 1 Or tbKurzbez.Text.Length < 1 Then
-            MsgBox("Ein oder mehrere benötigte Angaben wurden nicht ausgefüllt.", SellaRio.Exclamation, "Sprache konnte nicht hinzugefügt werden")
+            MsgBox("Ein oder mehrere benötigte Angaben wurden nicht ausgefüllt.", MsgBoxStyle.Exclamation, "Sprache konnte nicht hinzugefügt werden")
         Else
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()

@@ -15,7 +15,7 @@ Public Class frm_Settings
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
         Else
-            MsgBox("Fehler im ConnectionString:" & Environment.NewLine & m_Error, SellaRio.Critical, "Ungültiger ConnectionString")
+            MsgBox("Fehler im ConnectionString:" & Environment.NewLine & m_Error, MsgBoxStyle.Critical, "Ungültiger ConnectionString")
         End If
 
     End Sub
