@@ -328,7 +328,7 @@ Partial Friend Class F_Message
                     ' Trial registrations get no test-version notice.
                     If Regname <> "TRIAL" AndAlso Not Silent Then MsgBox(My.Resources.msgRegTestVersion)
                 Else
-                    If Not Silent AndAlso MsgBox(My.Resources.msgRegNotSuccessful.Replace("%CAUSE", returnvals(2)), SellaRio.YesNo) = MsgBoxResult.Yes Then
+                    If Not Silent AndAlso MsgBox(My.Resources.msgRegNotSuccessful.Replace("%CAUSE", returnvals(2)), MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                         TORTERIO_Register.RetryActivation = True
                     Else
                         TORTERIO_Register.RetryActivation = False
@@ -347,7 +347,7 @@ Partial Friend Class F_Message
 
                 Else
                     If Not Silent Then
-                        If MsgBox(My.Resources.msgRegNotSuccessful.Replace("%CAUSE", "Code nicht OK"), SellaRio.YesNo) = MsgBoxResult.Yes Then
+                        If MsgBox(My.Resources.msgRegNotSuccessful.Replace("%CAUSE", "Code nicht OK"), MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                             TORTERIO_Register.RetryActivation = True
                         Else
                             TORTERIO_Register.RetryActivation = False
