@@ -10,7 +10,7 @@ Public Class frm_Main
     Dim m_EnableEvents As Boolean = False
 
 #Region "Events"
-    Private Sub Form1_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub frm_Main_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         Try
             ' Without a registration the application exits at once.
             If TORTERIO.RegUpdate.Registration.Registration.TORTERIO_isregistered("TORTERIO_TranslateMask", "0041", "2", "", False, False, "") = True Then
@@ -47,7 +47,7 @@ Public Class frm_Main
         End Try
     End Sub
 
-    Private Sub Form1_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+    Private Sub frm_Main_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
 
         If Me.dgv.DataSource IsNot Nothing AndAlso m_Changes Then
             Dim result As DialogResult = MsgBox("Sollen die zuletzt getätigten Änderungen gespeichert werden?", MsgBoxStyle.YesNo Or MsgBoxStyle.Exclamation, "Änderungen Speichern")

@@ -38,7 +38,7 @@ Public Class FrmMainTests
     Public Sub ChosenLanguage_ComesBackSelectedAtTheNextStart()
         Dim frm As frm_Main = OpenMain(pConn)
         frm.cbSprachen.SelectedIndex = 1
-        CallPrivate(frm, "Form1_FormClosed", frm, New FormClosedEventArgs(CloseReason.UserClosing))
+        CallPrivate(frm, "frm_Main_FormClosed", frm, New FormClosedEventArgs(CloseReason.UserClosing))
         frm.Dispose()
         Settings.Reload()
 
