@@ -127,7 +127,7 @@ Public Class frm_Main
     End Sub
 
     Private Sub FillDGV()
-        Dim LangTable As DataTable
+        Dim KnowhowTable As DataTable
         Dim dt As DataTable
         Try
             ' Edits in the current table are offered for saving before it is replaced.
@@ -142,12 +142,12 @@ Public Class frm_Main
                 End If
             End If
 
-            LangTable = pTranslationDB.RunQuery("Select * From Knowhow where len(WB_TEXT)>0 ORDER BY WB_NR")
+            KnowhowTable = pTranslationDB.RunQuery("Select * From Knowhow where len(WB_TEXT)>0 ORDER BY WB_NR")
             ' Clone copies only the columns. m_dtMatrix never holds rows.
             dt = m_dtMatrix.Clone
             Dim nCurWB_NR As Integer = 0
 
-            For Each row As DataRow In LangTable.Rows
+            For Each row As DataRow In KnowhowTable.Rows
                 ' Rows arrive ordered by WB_NR, one row per text and language, so consecutive rows
                 ' with the same WB_NR fill one grid row. For example, (5, LA 1, "Ja") then (5, LA
                 ' 2, "Yes") give one row with col1 = "Ja" and col2 = "Yes". The Count = 0 test
@@ -284,8 +284,8 @@ Public Class frm_Main
                             ' Only non-empty cells of a new row are inserted.
                             If strTranslation <> "" Then
                                 Dim insertParamList As List(Of Data.Common.DbParameter) = pTranslationDB.createParamList("@ParWB_Text", strTranslation)
-                                Dim updateString As String = "INSERT INTO Knowhow (WB_NR, WB_Text, LA_NR) VALUES(" & nWB_NR_MAX & ", ? ," & col.ColumnName.Substring(3) & ")"
-                                pTranslationDB.RunQuery_ExecuteNonQuery(updateString, insertParamList)
+                                Dim insertString As String = "INSERT INTO Knowhow (WB_NR, WB_Text, LA_NR) VALUES(" & nWB_NR_MAX & ", ? ," & col.ColumnName.Substring(3) & ")"
+                                pTranslationDB.RunQuery_ExecuteNonQuery(insertString, insertParamList)
                             End If
                         End If
                     Next
@@ -366,10 +366,10 @@ Public Class frm_Main
             If result = Windows.Forms.DialogResult.OK Then
                 'save changes
 
-                Dim nLANR_MAX As DataTable = pTranslationDB.RunQuery("SELECT max(LA_NR) FROM Lang")
+                Dim dtMAX_Lang As DataTable = pTranslationDB.RunQuery("SELECT max(LA_NR) FROM Lang")
                 ' The new language number is max(LA_NR) + 1. Its grid column becomes "col" plus
                 ' that number.
-                Dim insertString As String = "INSERT INTO Lang (LA_NR, LA_Kurz, LA_Lang) VALUES(" & CInt(nLANR_MAX.Rows(0)(0)) + 1 & ", ? ,?)"
+                Dim insertString As String = "INSERT INTO Lang (LA_NR, LA_Kurz, LA_Lang) VALUES(" & CInt(dtMAX_Lang.Rows(0)(0)) + 1 & ", ? ,?)"
                 Dim paramList As List(Of Data.Common.DbParameter) = pTranslationDB.createParamList("@ParLA_Kurz", new_langForm.tbKurzbez.Text)
                 paramList.AddRange(pTranslationDB.createParamList("@ParLA_Lang", new_langForm.tbSprache.Text))
                 pTranslationDB.RunQuery_ExecuteNonQuery(insertString, paramList)
