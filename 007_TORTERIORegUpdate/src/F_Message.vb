@@ -384,7 +384,7 @@ Partial Friend Class F_Message
         MsgBox(My.Resources.msgCopyToClipboard)
     End Sub
 
-    Private Sub cmdTrial_Click(sender As Object, e As System.EventArgs) Handles cmdRequestCompanyID.Click
+    Private Sub cmdRequestCompanyID_Click(sender As Object, e As System.EventArgs) Handles cmdRequestCompanyID.Click
         Dim buildmailtoLink As String = ""
         Dim eMailAddr As String = "register@regservice.example"
         buildmailtoLink = eMailAddr & "?subject=" & My.Resources.eMailCompanyRequestSubject & "&body=" & My.Resources.eMailCompanyRequestBody
