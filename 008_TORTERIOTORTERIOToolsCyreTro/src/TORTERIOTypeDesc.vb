@@ -11,7 +11,7 @@
 ' Event PropertyValueChanged        : Raised after a property value has changed
 '*****************************************************************************************************************************************************************************
 Imports System.ComponentModel
-Imports TORTERIO.TORTERIOMessaging
+Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
 Imports System.Reflection
 
 ''' <summary>
