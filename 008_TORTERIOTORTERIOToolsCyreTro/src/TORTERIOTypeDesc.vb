@@ -838,16 +838,14 @@ Public Class TORTERIOTypeDesc
         Public Overrides ReadOnly Property Converter() As System.ComponentModel.TypeConverter
             Get
                 On Error Resume Next
-                Dim cvtRet As TypeConverter
-                Dim cvtTmp As TypeConverter = Nothing
+                Dim cvtRet As TypeConverter = Nothing
                 ' A converter set through AddProperty wins. Otherwise the base looks one up from
                 ' PropertyType.
                 If Not pConverter Is Nothing Then
-                    cvtTmp = pConverter
+                    cvtRet = pConverter
                 Else
-                    cvtTmp = MyBase.Converter 'type converter for this class
+                    cvtRet = MyBase.Converter 'type converter for this class
                 End If
-                cvtRet = cvtTmp
                 On Error GoTo 0
                 Return cvtRet
             End Get
@@ -856,17 +854,15 @@ Public Class TORTERIOTypeDesc
         '--------------------------------------------------------------------------------------------------------------------------------
         Public Overrides Function GetEditor(ByVal editorBaseType As System.Type) As Object
             On Error Resume Next
-            Dim objRet As Object
-            Dim objTmp As Object = Nothing
+            Dim objRet As Object = Nothing
 
             ' A custom editor is returned whatever editorBaseType is requested.
             If Not pEditor Is Nothing Then
-                objTmp = CType(pEditor, Object)
+                objRet = pEditor
 
             Else
-                objTmp = MyBase.GetEditor(editorBaseType) 'Editor for this class
+                objRet = MyBase.GetEditor(editorBaseType) 'Editor for this class
             End If
-            objRet = objTmp
             On Error GoTo 0
             Return objRet
         End Function
