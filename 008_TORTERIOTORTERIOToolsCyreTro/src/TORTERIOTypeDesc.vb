@@ -504,12 +504,12 @@ Public Class TORTERIOTypeDesc
         ' Converts the specified data to a String data type
         Public Overloads Overrides Function ConvertTo(ByVal context As ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object, ByVal destinationType As System.Type) As Object
             ' Boolean can be interpreted as a String
-            Dim strRet As Boolean
+            Dim bIsBoolean As Boolean
             ' Boolean.TryParse accepts "True" or "False" in any case. DBNull, Nothing, Nothing-like
-            ' text or "1" leave strRet False and show "Nein".
-            If Not IsDBNull(value) AndAlso Not value Is Nothing Then strRet = Boolean.TryParse(value.ToString, Nothing)
+            ' text or "1" leave bIsBoolean False and show "Nein".
+            If Not IsDBNull(value) AndAlso Not value Is Nothing Then bIsBoolean = Boolean.TryParse(value.ToString, Nothing)
 
-            If strRet Then
+            If bIsBoolean Then
                 ' The result is always a String, whatever destinationType was asked for.
                 Return IIf(value, "Ja", "Nein").ToString
             Else
@@ -577,23 +577,23 @@ Public Class TORTERIOTypeDesc
 
             ' Returned when the text matches no name. Example: IDs {10, 20} and names {"A", "B"}:
             ' "B" gives 20, "C" gives -1.
-            Dim m_arrItem As Integer = -1
+            Dim RetVal As Integer = -1
             ' Initialize because id can be zero
-            Dim iFound As Boolean = False
+            Dim bFound As Boolean = False
 
             Dim I As Integer
             For I = Me.pID.GetLowerBound(0) To Me.pID.GetUpperBound(0)
                 ' Text must equal a name exactly; the first match wins when names repeat.
                 If Me.pArr(I) = CType(value, String) Then
-                    m_arrItem = Me.pID(I)
-                    iFound = True
+                    RetVal = Me.pID(I)
+                    bFound = True
                     Exit For
                 End If
             Next I
 
             ' The boxed Integer ID is returned, so the stored property value is the ID, not the
             ' name.
-            Return m_arrItem
+            Return RetVal
 
         End Function
 
